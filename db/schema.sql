@@ -1,0 +1,75 @@
+-- Schema of the NPA back office; loaded once by run/start when the database is created.
+
+CREATE TABLE npa_system (
+    cmp_name    varchar(80) NOT NULL,
+    bnk_name    varchar(80) NOT NULL
+);
+
+CREATE TABLE npa_branch (
+    br_id       varchar(10) PRIMARY KEY,
+    br_name     varchar(60) NOT NULL,
+    br_cy_id    varchar(3)  NOT NULL,
+    br_lang_id  varchar(5)  NOT NULL,
+    busns_dt    date        NOT NULL
+);
+
+CREATE TABLE npa_product (
+    prd_id      varchar(10) PRIMARY KEY,
+    prd_desc    varchar(60) NOT NULL
+);
+
+CREATE TABLE npa_account (
+    br_id       varchar(10) NOT NULL REFERENCES npa_branch,
+    prd_id      varchar(10) NOT NULL REFERENCES npa_product,
+    acct_id     varchar(20) NOT NULL,
+    acct_name   varchar(60) NOT NULL,
+    acct_status varchar(10) NOT NULL,   -- REGULAR or NPA
+    real_bal    numeric(18,2) NOT NULL,
+    shadow_bal  numeric(18,2) NOT NULL,
+    npa_date    date,
+    npa_amount  numeric(18,2),
+    PRIMARY KEY (br_id, prd_id, acct_id)
+);
+
+CREATE TABLE npa_job_role (
+    job_role    varchar(20) PRIMARY KEY,
+    role_name   varchar(60) NOT NULL
+);
+
+CREATE TABLE npa_user (
+    usr_id      varchar(20) PRIMARY KEY,
+    usr_name    varchar(60) NOT NULL,
+    job_role    varchar(20) NOT NULL REFERENCES npa_job_role,
+    br_id       varchar(10) NOT NULL REFERENCES npa_branch
+);
+
+-- Menus: type M is a menu (its link is opened as it is), type S a screen (opened with ACR, MID, SCR, MPT).
+CREATE TABLE npa_menu (
+    mnu_id        varchar(10) PRIMARY KEY,
+    parent_id     varchar(10) REFERENCES npa_menu,
+    mnu_type      char(1)     NOT NULL,
+    menu_path     varchar(200) NOT NULL,
+    link          varchar(200) NOT NULL,
+    scr_id        varchar(60),
+    scr_acronym   varchar(20) UNIQUE,
+    scr_type      varchar(5),
+    access_rights varchar(20),
+    sort_no       integer     NOT NULL
+);
+
+CREATE TABLE npa_role_menu (
+    job_role    varchar(20) NOT NULL REFERENCES npa_job_role,
+    mnu_id      varchar(10) NOT NULL REFERENCES npa_menu,
+    PRIMARY KEY (job_role, mnu_id)
+);
+
+CREATE TABLE npa_audit_trail (
+    audit_id    serial PRIMARY KEY,
+    unique_id   varchar(100) NOT NULL,
+    audit_kind  varchar(20) NOT NULL,
+    usr_id      varchar(20) NOT NULL,
+    mnu_id      varchar(10) NOT NULL,
+    audit_dt    date        NOT NULL,
+    action      varchar(30) NOT NULL,
+    logged_at   timestamp   NOT NULL DEFAULT now()
+);
