@@ -73,3 +73,25 @@ CREATE TABLE npa_audit_trail (
     action      varchar(30) NOT NULL,
     logged_at   timestamp   NOT NULL DEFAULT now()
 );
+
+-- Records of the entry screens. Each key has at most one authorised (A), one waiting for
+-- approval (U, rec_action N add, M modify, D delete) and one draft (F) row; replaced
+-- authorised versions stay as history (H).
+CREATE TABLE npa_marking (
+    rec_id        serial PRIMARY KEY,
+    br_id         varchar(10) NOT NULL,
+    prd_id        varchar(10) NOT NULL,
+    acct_id       varchar(20) NOT NULL,
+    npa_dt        date,
+    regularize_dt date,
+    npa_amount    numeric(18,2),
+    remarks       text,
+    applied_dt    timestamp,              -- when Execute or a migration applied it to the account
+    rec_status    char(1)     NOT NULL,
+    rec_action    char(1),
+    maker_id      varchar(20) NOT NULL,
+    maker_dt      timestamp   NOT NULL DEFAULT now(),
+    checker_id    varchar(20),
+    checker_dt    timestamp
+);
+CREATE UNIQUE INDEX npa_marking_one ON npa_marking (br_id, prd_id, acct_id, rec_status) WHERE rec_status <> 'H';

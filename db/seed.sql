@@ -15,6 +15,12 @@ INSERT INTO npa_account VALUES
     ('B001', 'TL', '1004', 'Deepak Motors',      'NPA',      30000.00,  29000.00, '2024-09-30', 30000.00),
     ('B001', 'TL', '1005', 'Esha Pharma',        'REGULAR', 200000.00, 198000.00, NULL, NULL),
     ('B001', 'CC', '1006', 'Farid Steel',        'REGULAR',  60000.00,  60000.00, NULL, NULL),
+    ('B001', 'TL', '1007', 'Jaya Exports',       'REGULAR',  75000.00,  74000.00, NULL, NULL),
+    ('B001', 'TL', '1008', 'Kamal Builders',     'REGULAR', 300000.00, 295000.00, NULL, NULL),
+    ('B001', 'CC', '1009', 'Lata Stores',        'REGULAR',  25000.00,  25000.00, NULL, NULL),
+    ('B001', 'CC', '1010', 'Mohan Dairy',        'REGULAR',  55000.00,  54000.00, NULL, NULL),
+    ('B001', 'TL', '1011', 'Nila Prints',        'REGULAR',  90000.00,  89000.00, NULL, NULL),
+    ('B001', 'TL', '1012', 'Om Logistics',       'REGULAR', 110000.00, 108000.00, NULL, NULL),
     ('B002', 'TL', '2001', 'Gopal Agencies',     'NPA',      95000.00,  94000.00, '2025-05-15', 90000.00),
     ('B002', 'CC', '2002', 'Hari Electricals',   'REGULAR',  70000.00,  70000.00, NULL, NULL),
     ('B002', 'TL', '2003', 'Indu Garments',      'REGULAR', 150000.00, 149000.00, NULL, NULL);

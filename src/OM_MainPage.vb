@@ -26,6 +26,11 @@ Public Class OM_MainPage
         Return FnMenuDataSet("WHERE m.mnu_id = (SELECT parent_id FROM npa_menu WHERE mnu_id = @p0)", StrMnuId)
     End Function
 
+    ''' <summary>The child rows of the menu StrMnuId that the job role may open.</summary>
+    Public Function FnGetChildMnuDetl(ByVal StrKey As String, ByVal StrToolTxt As String, ByVal StrUsrId As String, ByVal StrMnuId As String, ByVal StrJobRole As String) As DataSet
+        Return FnMenuDataSet("JOIN npa_role_menu r ON r.mnu_id = m.mnu_id AND r.job_role = @p1 WHERE m.parent_id = @p0", StrMnuId, StrJobRole)
+    End Function
+
     ''' <summary>The top menu, the one without a parent.</summary>
     Public Function FnGetTopMenuDetl(ByVal StrKey As String, ByVal StrMnuId As String, ByVal StrUsrId As String, ByVal StrJobRole As String) As DataSet
         Return FnMenuDataSet("WHERE m.parent_id IS NULL")

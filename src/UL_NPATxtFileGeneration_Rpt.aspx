@@ -42,7 +42,7 @@
         <td>
           <tt:TTtext id="TXTBrID" runat="server" onchange="FnKeyLeave()" />
           <input type="button" id="TTFTXTBrID" runat="server" value="..." />
-          <asp:TextBox id="DTXTBrID" runat="server" ReadOnly="true" />
+          <asp:TextBox id="DTXTBrID" runat="server" />
           <asp:Label id="VTXTBrID" runat="server" style="color: #a00;" />
         </td>
       </tr>

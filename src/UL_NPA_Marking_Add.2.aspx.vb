@@ -94,7 +94,7 @@ Partial Public Class UL_NPA_Marking_Add
 
                 ' The caption XML is filled with values, serialized again and stored in ViewState.
                 ' Postbacks then restore it instead of rebuilding it.
-                Dim xdoc As New Xml.XmlDocument()
+                Dim xdoc As New System.Xml.XmlDocument()
                 xdoc.LoadXml(StrXmlCaption)
                 ProcAsgnValToCaptn(xdoc)
                 StrXmlCaption = xdoc.InnerXml

@@ -242,7 +242,7 @@ Partial Public Class UL_NPA_Marking_Add
     End Function
 
 
-    Private Function FnAsgnCaptn(ByRef xmlDoc As Xml.XmlDocument, ByVal strCaptn As String, ByVal StrName As String, ByVal ResValue As String) As String
+    Private Function FnAsgnCaptn(ByRef xmlDoc As System.Xml.XmlDocument, ByVal strCaptn As String, ByVal StrName As String, ByVal ResValue As String) As String
         Try
             Dim BlnObjProcessed As Boolean
             BlnObjProcessed = False

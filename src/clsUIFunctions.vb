@@ -36,4 +36,11 @@ Public Class clsUIFunctions
         Return objCom
     End Function
 
+    ''' <summary>The ids of the screen's records waiting for approval with the key values (split by the GetIt delimiter).</summary>
+    Public Function FnGetUnAuthorizedId(ByVal StrUniqueId As String, ByVal StrScrId As String, ByVal StrKeyFields As String) As String()
+        Dim objOM As OM_NPA.OM_RecordCycle = OM_NPA.OM_RecordCycle.FnForScreen(StrScrId)
+        If objOM Is Nothing Then Return New String() {}
+        Return objOM.FnWaitingIds(Split(StrKeyFields, FnGetDelimiter("GetIt")))
+    End Function
+
 End Class

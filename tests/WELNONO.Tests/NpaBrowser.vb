@@ -31,13 +31,13 @@ Public Class NpaBrowser
         Return Open(WebUtility.HtmlDecode(Regex.Match(Html, "href=""([^""]*MID=" & StrMnuId & "[^""]*)""").Groups(1).Value))
     End Function
 
-    ''' <summary>The form's fields as the browser would post them.</summary>
-    Public Function Fields() As Dictionary(Of String, String)
+    ''' <summary>The form's fields as the browser would post them (with the disabled ones when blnDisabled).</summary>
+    Public Function Fields(Optional ByVal blnDisabled As Boolean = False) As Dictionary(Of String, String)
         Dim objFields As New Dictionary(Of String, String)
         For Each objTag As Match In Regex.Matches(Html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
             Dim StrName As String = Attr(objTag.Value, "name")
             Dim StrType As String = Attr(objTag.Value, "type").ToLower()
-            If StrName = "" OrElse StrType = "button" OrElse StrType = "submit" Then Continue For
+            If StrName = "" OrElse StrType = "button" OrElse StrType = "submit" OrElse (Not blnDisabled AndAlso Regex.IsMatch(objTag.Value, "\sdisabled\b")) Then Continue For
             If StrType = "checkbox" AndAlso Not objTag.Value.Contains("checked") Then Continue For
             objFields(StrName) = If(StrType = "checkbox" AndAlso Attr(objTag.Value, "value") = "", "on", Attr(objTag.Value, "value"))
         Next
@@ -72,7 +72,7 @@ Public Class NpaBrowser
     ''' <summary>The value of a form field of the last page.</summary>
     Public Function Field(ByVal StrName As String) As String
         Dim StrValue As String = Nothing
-        Return If(Fields().TryGetValue(StrName, StrValue), StrValue, Nothing)
+        Return If(Fields(True).TryGetValue(StrName, StrValue), StrValue, Nothing)
     End Function
 
     ''' <summary>The text of the element with the id (a label, a cell).</summary>
@@ -82,7 +82,7 @@ Public Class NpaBrowser
 
     ''' <summary>The message the page shows with FnDispMsg, "" when none.</summary>
     Public Function Message() As String
-        Return Regex.Match(Html, "FnDispMsg\('(.*?)',").Groups(1).Value
+        Return Regex.Unescape(Regex.Match(Html, "FnDispMsg\('(.*?)',").Groups(1).Value)
     End Function
 
     ''' <summary>The address the page opens with window.open, "" when none.</summary>
