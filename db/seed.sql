@@ -22,6 +22,12 @@ INSERT INTO npa_account VALUES
     ('B001', 'TL', '1011', 'Nila Prints',        'REGULAR',  90000.00,  89000.00, NULL, NULL),
     ('B001', 'TL', '1012', 'Om Logistics',       'REGULAR', 110000.00, 108000.00, NULL, NULL),
     ('B002', 'TL', '2001', 'Gopal Agencies',     'NPA',      95000.00,  94000.00, '2025-05-15', 90000.00),
+    ('B002', 'TL', '2004', 'Pooja Tiles',        'REGULAR',  40000.00,  40000.00, NULL, NULL),
+    ('B002', 'TL', '2005', 'Quadri Metals',      'REGULAR',  65000.00,  64000.00, NULL, NULL),
+    ('B002', 'TL', '2006', 'Ravi Transport',     'REGULAR',  85000.00,  84000.00, NULL, NULL),
+    ('B002', 'TL', '2007', 'Sunita Crafts',      'REGULAR',  35000.00,  35000.00, NULL, NULL),
+    ('B002', 'TL', '2008', 'Tarun Motors',       'REGULAR', 120000.00, 119000.00, NULL, NULL),
+    ('B002', 'TL', '2009', 'Uma Bakers',         'REGULAR',  15000.00,  15000.00, NULL, NULL),
     ('B002', 'CC', '2002', 'Hari Electricals',   'REGULAR',  70000.00,  70000.00, NULL, NULL),
     ('B002', 'TL', '2003', 'Indu Garments',      'REGULAR', 150000.00, 149000.00, NULL, NULL);
 

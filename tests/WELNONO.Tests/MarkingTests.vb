@@ -9,8 +9,9 @@ Public Class MarkingTests
         Return objChanges
     End Function
 
+    ''' <summary>The keys of an account; accounts 2xxx are of branch B002, the others of B001.</summary>
     Friend Shared Function Keys(ByVal StrAcct As String, Optional ByVal StrPrd As String = "TL") As Dictionary(Of String, String)
-        Return Changes("TXTBrID", "B001", "TXTPrdID", StrPrd, "TXTAcctID", StrAcct)
+        Return Changes("TXTBrID", If(StrAcct.StartsWith("2"), "B002", "B001"), "TXTPrdID", StrPrd, "TXTAcctID", StrAcct)
     End Function
 
     Friend Shared Function Entry(ByVal StrNpaDt As String, ByVal StrAmount As String, Optional ByVal StrRegDt As String = "", Optional ByVal StrRemarks As String = "") As Dictionary(Of String, String)
@@ -33,7 +34,7 @@ Public Class MarkingTests
     End Sub
 
     Friend Shared Function Marking(ByVal StrStatuses As String, ByVal StrAcct As String) As Long
-        Return DbValue("SELECT COUNT(*) FROM npa_marking WHERE br_id = 'B001' AND acct_id = @p0 AND rec_status IN (" & StrStatuses & ")", StrAcct)
+        Return DbValue("SELECT COUNT(*) FROM npa_marking WHERE acct_id = @p0 AND rec_status IN (" & StrStatuses & ")", StrAcct)
     End Function
 
     <Fact>
