@@ -28,6 +28,9 @@ INSERT INTO npa_account VALUES
     ('B002', 'TL', '2007', 'Sunita Crafts',      'REGULAR',  35000.00,  35000.00, NULL, NULL),
     ('B002', 'TL', '2008', 'Tarun Motors',       'REGULAR', 120000.00, 119000.00, NULL, NULL),
     ('B002', 'TL', '2009', 'Uma Bakers',         'REGULAR',  15000.00,  15000.00, NULL, NULL),
+    ('B002', 'CC', '2010', 'Vimal Paints',       'REGULAR',  45000.00,  45000.00, NULL, NULL),
+    ('B002', 'CC', '2011', 'Waman Cycles',       'REGULAR',  52000.00,  51000.00, NULL, NULL),
+    ('B002', 'CC', '2012', 'Yash Optics',        'REGULAR',  61000.00,  60000.00, NULL, NULL),
     ('B002', 'CC', '2002', 'Hari Electricals',   'REGULAR',  70000.00,  70000.00, NULL, NULL),
     ('B002', 'TL', '2003', 'Indu Garments',      'REGULAR', 150000.00, 149000.00, NULL, NULL);
 

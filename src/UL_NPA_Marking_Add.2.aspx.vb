@@ -83,7 +83,10 @@ Partial Public Class UL_NPA_Marking_Add
                 BtnClose.Visible = False
                 ' A tag starting with "V" reuses the dataset held in the session. Any other tag
                 ' starts a new dataset and new entity values.
-                If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" Then
+                ' The view page hands a toolbar action over as one letter in <screen id>CALLED,
+                ' with its entity values and dataset kept under the same screen id.
+                Dim strHanded As String = CStr(Session(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "CALLED"))
+                If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" And Len(strHanded) <> 1 Then
                     FnInitDataset()
                     procInitEntVar()
                 Else
@@ -147,6 +150,12 @@ Partial Public Class UL_NPA_Marking_Add
                         Session.Remove("Dsflds")
                         FnRetriveFromDs()
                     End If
+                End If
+
+                If Len(strHanded) = 1 Then
+                    FnRetriveFromDs()
+                    ToolTxt.Value = strHanded
+                    FnToolbarActions(strHanded, True)
                 End If
 
                 '   Following block will call all custom functions under Page Init event

@@ -260,7 +260,7 @@ Partial Public Class UL_NPA_Marking_View
 
                 drBtnUp = dsBtnUp.Tables(0).Rows(0)
 
-                strTemp = hdnpagequerystrval.Value
+                strTemp = HdnPageQryStrVal.Value
 
                 HdnPageQryStrVal.Value = FnChkDBNull(drBtnUp.Item("MId").Trim, "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("ScrId").Trim, "String") + "|"
@@ -305,7 +305,7 @@ Partial Public Class UL_NPA_Marking_View
 
                 drBtnClose = dsBtnClose.Tables(0).Rows(0)
 
-                strTemp = hdnpagequerystrval.Value
+                strTemp = HdnPageQryStrVal.Value
 
                 HdnPageQryStrVal.Value = FnChkDBNull(drBtnClose.Item("MId").Trim, "String") + "|"
                 HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("ScrId").Trim, "String") + "|"

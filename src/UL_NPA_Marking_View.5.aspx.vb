@@ -198,9 +198,9 @@ Partial Class UL_NPA_Marking_View
 
         Try
             Dim XNFRW_Eintiy As Integer
-            Dim XDoc As Xml.XmlDocument
-            Dim XNodeMain As Xml.XmlNode
-            XDoc = New Xml.XmlDocument
+            Dim XDoc As System.Xml.XmlDocument
+            Dim XNodeMain As System.Xml.XmlNode
+            XDoc = New System.Xml.XmlDocument
             XDoc.LoadXml(StrXML) 'Remarks will come from FRW using GetErrorMessagedb function.
             XNodeMain = XDoc.SelectSingleNode("ERRMSG")
             XNFRW_Eintiy = XNodeMain.SelectNodes(MsgType).Count
@@ -212,12 +212,12 @@ Partial Class UL_NPA_Marking_View
         End Try
     End Function
 
-    Private Function FnMsgBoxSettings(ByVal XDoc As Xml.XmlDocument, _
+    Private Function FnMsgBoxSettings(ByVal XDoc As System.Xml.XmlDocument, _
                             ByRef StrBtnType As String, _
                               ByRef StrDefFocus As String, _
                                ByRef StrDefEvent As String)
         Try
-            Dim XElementMsgBox As Xml.XmlElement
+            Dim XElementMsgBox As System.Xml.XmlElement
             XElementMsgBox = XDoc.SelectSingleNode("ERRMSG").Item("MSGBOXSET")
             StrBtnType = XElementMsgBox.Item("BTNTYPE").InnerText
             StrDefFocus = XElementMsgBox.Item("DEFFOCUS").InnerText
@@ -238,9 +238,9 @@ Partial Class UL_NPA_Marking_View
             Dim StrDefEvent As String
             Dim strMsgBoxType As String
             Dim StrDefFocus As String
-            Dim XDoc As Xml.XmlDocument
-            Dim XNodeMain As Xml.XmlNode
-            XDoc = New Xml.XmlDocument
+            Dim XDoc As System.Xml.XmlDocument
+            Dim XNodeMain As System.Xml.XmlNode
+            XDoc = New System.Xml.XmlDocument
             XDoc.LoadXml(StrRtnErrMsg) 'Remarks will come from FRW using GetErrorMessagedb function.
             XNodeMain = XDoc.SelectSingleNode("ERRMSG")
             If XNodeMain.SelectNodes("MSGBOXSET").Count > 0 Then
@@ -321,13 +321,13 @@ Partial Class UL_NPA_Marking_View
     End Function ' END FnShowMsgPage
 
     Private Function FnSetTagValue(ByVal XMLStr As String, ByVal TagName As String, ByVal value As String) As String
-        Dim MasterXMLDoc As Xml.XmlDocument
-        Dim oXMLElement As Xml.XmlElement
+        Dim MasterXMLDoc As System.Xml.XmlDocument
+        Dim oXMLElement As System.Xml.XmlElement
 
         Try
-            MasterXMLDoc = New Xml.XmlDocument
+            MasterXMLDoc = New System.Xml.XmlDocument
             MasterXMLDoc.LoadXml(XMLStr)
-            oXMLElement = CType(MasterXMLDoc.GetElementsByTagName(TagName).Item(0), Xml.XmlElement)
+            oXMLElement = CType(MasterXMLDoc.GetElementsByTagName(TagName).Item(0), System.Xml.XmlElement)
             oXMLElement.InnerXml = FnGetTagValue(XMLStr, "MSGVALUE") + value
             Return MasterXMLDoc.InnerXml
         Catch
@@ -337,10 +337,10 @@ Partial Class UL_NPA_Marking_View
     Private Function FnGetTagValue(ByVal Str As String, ByVal TagName As String) As String
 
         Try
-            Dim MasterXMLDoc As Xml.XmlDocument
-            Dim oNodeList As Xml.XmlNodeList
+            Dim MasterXMLDoc As System.Xml.XmlDocument
+            Dim oNodeList As System.Xml.XmlNodeList
 
-            MasterXMLDoc = New Xml.XmlDocument
+            MasterXMLDoc = New System.Xml.XmlDocument
             MasterXMLDoc.LoadXml(Str)
             oNodeList = MasterXMLDoc.GetElementsByTagName(TagName)
             If oNodeList.Count > 0 Then
