@@ -95,3 +95,17 @@ CREATE TABLE npa_marking (
     checker_dt    timestamp
 );
 CREATE UNIQUE INDEX npa_marking_one ON npa_marking (br_id, prd_id, acct_id, rec_status) WHERE rec_status <> 'H';
+
+CREATE TABLE npa_migration (
+    rec_id        serial PRIMARY KEY,
+    br_id         varchar(10) NOT NULL,
+    from_dt       date        NOT NULL,
+    to_dt         date        NOT NULL,
+    rec_status    char(1)     NOT NULL,
+    rec_action    char(1),
+    maker_id      varchar(20) NOT NULL,
+    maker_dt      timestamp   NOT NULL DEFAULT now(),
+    checker_id    varchar(20),
+    checker_dt    timestamp
+);
+CREATE UNIQUE INDEX npa_migration_one ON npa_migration (br_id, from_dt, to_dt, rec_status) WHERE rec_status <> 'H';

@@ -21,6 +21,7 @@ INSERT INTO npa_account VALUES
     ('B001', 'CC', '1010', 'Mohan Dairy',        'REGULAR',  55000.00,  54000.00, NULL, NULL),
     ('B001', 'TL', '1011', 'Nila Prints',        'REGULAR',  90000.00,  89000.00, NULL, NULL),
     ('B001', 'TL', '1012', 'Om Logistics',       'REGULAR', 110000.00, 108000.00, NULL, NULL),
+    ('B001', 'TL', '1013', 'Bina Fabrics',       'REGULAR',  68000.00,  67000.00, NULL, NULL),
     ('B002', 'TL', '2001', 'Gopal Agencies',     'NPA',      95000.00,  94000.00, '2025-05-15', 90000.00),
     ('B002', 'TL', '2004', 'Pooja Tiles',        'REGULAR',  40000.00,  40000.00, NULL, NULL),
     ('B002', 'TL', '2005', 'Quadri Metals',      'REGULAR',  65000.00,  64000.00, NULL, NULL),
@@ -31,6 +32,8 @@ INSERT INTO npa_account VALUES
     ('B002', 'CC', '2010', 'Vimal Paints',       'REGULAR',  45000.00,  45000.00, NULL, NULL),
     ('B002', 'CC', '2011', 'Waman Cycles',       'REGULAR',  52000.00,  51000.00, NULL, NULL),
     ('B002', 'CC', '2012', 'Yash Optics',        'REGULAR',  61000.00,  60000.00, NULL, NULL),
+    ('B002', 'TL', '2013', 'Zeenat Foods',       'REGULAR',  48000.00,  47000.00, NULL, NULL),
+    ('B002', 'TL', '2014', 'Anil Hardware',      'REGULAR',  58000.00,  57000.00, NULL, NULL),
     ('B002', 'CC', '2002', 'Hari Electricals',   'REGULAR',  70000.00,  70000.00, NULL, NULL),
     ('B002', 'TL', '2003', 'Indu Garments',      'REGULAR', 150000.00, 149000.00, NULL, NULL);
 

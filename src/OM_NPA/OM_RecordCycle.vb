@@ -131,6 +131,8 @@ Namespace OM_NPA
             Select Case StrScrId
                 Case "UL_NPA_Marking_Add", "UL_NPA_Marking_View"
                     Return New OM_Marking
+                Case "UL_NPA_Migration_Add"
+                    Return New OM_NPAMigration
             End Select
             Return Nothing
         End Function
@@ -214,6 +216,24 @@ Namespace OM_NPA
                 FnSetEnt("evModifiedDate", Now.ToString(Global_asax.DateFormat & " HH:mm", CultureInfo.InvariantCulture))
             End If
             Return FnReply(True, "PROCESS", StrText)
+        End Function
+
+        ''' <summary>Fills the branch name; the branch and the date fields named must be valid when given or required.</summary>
+        Protected Function FnDescribeBranchAndDates(ByVal blnRequired As Boolean, ByVal ParamArray arrDates() As String) As String
+            FnSetFld("DBrID", "", FldTable)
+            If FnFld("BrID", FldTable) <> "" Then
+                FnSetFld("DBrID", FnBranchName(FnFld("BrID", FldTable)), FldTable)
+                If FnFld("DBrID", FldTable) = "" Then Return "Branch " & FnFld("BrID", FldTable) & " does not exist"
+            ElseIf blnRequired Then
+                Return "Enter the branch"
+            End If
+            Dim dtValue As Date
+            For Each StrFld As String In arrDates
+                If (blnRequired OrElse FnFld(StrFld, FldTable) <> "") AndAlso Not FnDate(FnFld(StrFld, FldTable), dtValue) Then
+                    Return "Enter the dates as " & Global_asax.DateFormat
+                End If
+            Next
+            Return Nothing
         End Function
 
         ''' <summary>Writes a plain report of the record on screen (caption: value for the keys, their descriptions and the data fields).</summary>

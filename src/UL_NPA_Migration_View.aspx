@@ -1,0 +1,1 @@
+UL_NPA_Migration_Add.aspx
