@@ -109,3 +109,28 @@ CREATE TABLE npa_migration (
     checker_dt    timestamp
 );
 CREATE UNIQUE INDEX npa_migration_one ON npa_migration (br_id, from_dt, to_dt, rec_status) WHERE rec_status <> 'H';
+
+CREATE TABLE npa_consolidation (
+    rec_id        serial PRIMARY KEY,
+    br_id         varchar(10) NOT NULL,
+    as_on_dt      date        NOT NULL,
+    rec_status    char(1)     NOT NULL,
+    rec_action    char(1),
+    maker_id      varchar(20) NOT NULL,
+    maker_dt      timestamp   NOT NULL DEFAULT now(),
+    checker_id    varchar(20),
+    checker_dt    timestamp
+);
+CREATE UNIQUE INDEX npa_consolidation_one ON npa_consolidation (br_id, as_on_dt, rec_status) WHERE rec_status <> 'H';
+
+-- Figures stored by a consolidation run (Execute), one row per branch and as-on date.
+CREATE TABLE npa_consolidation_run (
+    br_id         varchar(10) NOT NULL,
+    as_on_dt      date        NOT NULL,
+    npa_count     integer     NOT NULL,
+    npa_amount    numeric(18,2) NOT NULL,
+    real_bal      numeric(18,2) NOT NULL,
+    run_by        varchar(20) NOT NULL,
+    run_at        timestamp   NOT NULL DEFAULT now(),
+    PRIMARY KEY (br_id, as_on_dt)
+);

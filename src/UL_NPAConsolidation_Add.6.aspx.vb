@@ -111,7 +111,7 @@ Partial Public Class UL_NPAConsolidation_Add
     End Function
     Public Function FnClearKeyCtls()
         Try
-
+            TTDAsOnDate.Text = ""
         Catch
             Throw
         Finally

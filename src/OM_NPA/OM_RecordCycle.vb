@@ -133,6 +133,8 @@ Namespace OM_NPA
                     Return New OM_Marking
                 Case "UL_NPA_Migration_Add"
                     Return New OM_NPAMigration
+                Case "UL_NPAConsolidation_Add"
+                    Return New OM_NPAConsolidation
             End Select
             Return Nothing
         End Function

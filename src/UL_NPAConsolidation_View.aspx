@@ -1,0 +1,1 @@
+UL_NPAConsolidation_Add.aspx
