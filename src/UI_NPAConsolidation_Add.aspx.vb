@@ -127,7 +127,10 @@ Partial Public Class UL_NPAConsolidation_Add
                 BtnClose.Visible = False
                 ' An operation tag starting with "V" is view mode. Fields are then loaded from
                 ' session instead of starting a fresh dataset.
-                If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" Then
+                ' The view page hands a toolbar action over as one letter in <screen id>CALLED,
+                ' with its entity values and dataset kept under the same screen id.
+                Dim strHanded As String = CStr(Session(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "CALLED"))
+                If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" And Len(strHanded) <> 1 Then
                     FnInitDataset()
                     procInitEntVar()
                 Else
@@ -190,6 +193,12 @@ Partial Public Class UL_NPAConsolidation_Add
                         Session.Remove("Dsflds")
                         Call FnRetriveFromDs()
                     End If
+                End If
+
+                If Len(strHanded) = 1 Then
+                    FnRetriveFromDs()
+                    ToolTxt.Value = strHanded
+                    FnToolbarActions(strHanded, True)
                 End If
 
                 If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" Then

@@ -90,7 +90,10 @@ Partial Public Class UL_NPA_Migration_Add
                     BtnClose.Visible = False
                     ' Operation tags starting with "V" load the stored fields from session. Any
                     ' other tag starts from a fresh dataset and fresh entity variables.
-                    If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" Then
+                    ' The view page hands a toolbar action over as one letter in <screen id>CALLED,
+                    ' with its entity values and dataset kept under the same screen id.
+                    Dim strHanded As String = CStr(Session(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "CALLED"))
+                    If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" And Len(strHanded) <> 1 Then
                         FnInitDataset()
                         procInitEntVar()
                     Else
@@ -161,6 +164,12 @@ Partial Public Class UL_NPA_Migration_Add
                         End If
                     End If
 
+
+                    If Len(strHanded) = 1 Then
+                        FnRetriveFromDs()
+                        ToolTxt.Value = strHanded
+                        FnToolbarActions(strHanded, True)
+                    End If
 
                     If Left(FnRtnColValue("evOprtnTag"), 1) <> "V" Then
                         If IsChildPage Then

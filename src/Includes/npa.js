@@ -24,6 +24,33 @@
     window.location.href = url;
   };
 
+  /* ---- report windows ----
+     Print and Execute open the report with window.open from a startup script, after the
+     postback; a popup blocker stops that (no user click), so offer the file as a link instead. */
+  var nativeOpen = window.open;
+  window.open = function (url) {
+    var w = null, box, text, a, btns;
+    try { w = nativeOpen.apply(window, arguments); } catch (ignore) { w = null; }
+    if (!w && url && document.body) {
+      box = msgBox(); text = el('npaMsgText'); btns = el('npaMsgBtns');
+      el('npaMsgTitle').textContent = 'Report';
+      text.textContent = 'The browser blocked the report window. Open it here: ';
+      a = document.createElement('a');
+      a.href = url; a.target = '_blank'; a.id = 'npaReportLink';
+      a.appendChild(document.createTextNode(String(url).replace(/^.*\//, '')));
+      a.onclick = msgHide;
+      text.appendChild(a);
+      while (btns.firstChild) { btns.removeChild(btns.firstChild); }
+      btns.appendChild(document.createElement('button'));
+      btns.firstChild.type = 'button'; btns.firstChild.id = 'npaMsgOk';
+      btns.firstChild.appendChild(document.createTextNode('OK'));
+      btns.firstChild.onclick = msgHide;
+      box.style.display = 'block';
+      a.focus();
+    }
+    return w;
+  };
+
   /* ---- processing indicator ---- */
   window.fnOnProcessStart = function () {
     var e = el('sbProcess');
@@ -76,9 +103,26 @@
     return box;
   }
 
-  function msgAnswer(answer) {
+  /* a modal box covers the page so that nothing else can be posted while it waits */
+  function msgShade(show) {
+    var s = el('npaMsgShade');
+    if (!s && show) {
+      s = document.createElement('div');
+      s.id = 'npaMsgShade';
+      s.style.cssText = 'position:fixed;top:0;left:0;right:0;bottom:0;background:rgba(0,0,0,.15);z-index:9999;';
+      document.body.appendChild(s);
+    }
+    if (s) { s.style.display = show ? 'block' : 'none'; }
+  }
+
+  function msgHide() {
     var box = el('npaMsgBox');
     if (box) { box.style.display = 'none'; }
+    msgShade(false);
+  }
+
+  function msgAnswer(answer) {
+    msgHide();
     setHidden('HdnErrMsgvalue', answer);
     clickEl('btnHdnErrMsg');
   }
@@ -108,6 +152,7 @@
       focusMap.ok = addMsgButton(btns, 'npaMsgOk', 'OK', 'N');
     }
     box.style.display = 'block';
+    msgShade(!!modal && String(modal) !== 'false');
     var f = focusMap[String(defFocus || '').toLowerCase()] || btns.firstChild;
     if (f) { f.focus(); }
   };
@@ -176,18 +221,28 @@
   };
 
   /* ---- task groups ---- */
+  function flag(v) {
+    v = String(v == null ? '' : v).toLowerCase();
+    if (v === 'y' || v === 'true') { return true; }
+    if (v === 'n' || v === 'false') { return false; }
+    return null;
+  }
+
   window.FnTaskGroupsProp = function (ctlId, enable, visible, readonly, rowhide, clearctl) {
     var c = el(ctlId), tr;
     if (!c) { return; }
-    if (enable === 'true') { c.disabled = false; } else if (enable === 'false') { c.disabled = true; }
-    if (visible === 'false') { c.style.display = 'none'; } else if (visible === 'true') { c.style.display = ''; }
-    if (readonly === 'true') { c.readOnly = true; } else if (readonly === 'false') { c.readOnly = false; }
-    if (rowhide === 'true' || rowhide === 'false') {
+    /* the pages send the flags lower-cased: 'y'/'n' (or 'true'/'false'); anything else leaves it */
+    enable = flag(enable); visible = flag(visible); readonly = flag(readonly);
+    rowhide = flag(rowhide); clearctl = flag(clearctl);
+    if (enable !== null) { c.disabled = !enable; }
+    if (visible !== null) { c.style.display = visible ? '' : 'none'; }
+    if (readonly !== null) { c.readOnly = readonly; }
+    if (rowhide !== null) {
       tr = c.parentNode;
       while (tr && tr.nodeName !== 'TR') { tr = tr.parentNode; }
-      if (tr) { tr.style.display = (rowhide === 'true') ? 'none' : ''; }
+      if (tr) { tr.style.display = rowhide ? 'none' : ''; }
     }
-    if (clearctl === 'true' && 'value' in c) { c.value = ''; }
+    if (clearctl === true && 'value' in c) { c.value = ''; }
   };
 
   window.FnExecuteTasks = function (taskName) {

@@ -2,14 +2,7 @@
 Public Class ConsolidationTests
 
     Private Shared Function Request(ByVal StrBr As String, ByVal StrAsOn As String) As Dictionary(Of String, String)
-        Return MarkingTests.Changes("TXTBrID", StrBr, "TTDAsOnDate", StrAsOn)
-    End Function
-
-    Private Shared Function OnRequest(ByVal StrUsr As String, ByVal StrLetter As String, ByVal objRequest As Dictionary(Of String, String)) As NpaBrowser
-        Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn(StrUsr)
-        objBrowser.OpenScreen("M0504")
-        objBrowser.Tool(StrLetter, objRequest)
-        Return objBrowser
+        Return NpaBrowser.Changes("TXTBrID", StrBr, "TTDAsOnDate", StrAsOn)
     End Function
 
     Private Shared Function Requests(ByVal StrStatus As String, ByVal StrAsOn As String) As Long
@@ -21,48 +14,52 @@ Public Class ConsolidationTests
         Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn("MAKER1")
         objBrowser.OpenScreen("M0504")
         Assert.Equal("NPA Consolidation", objBrowser.Text("LTXTPGCaption"))
-        objBrowser.Post("btnHidden", MarkingTests.Changes("TXTBrID", "B001"))
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B001"))
         Assert.Equal("Main Branch", objBrowser.Field("DTXTBrID"))
-        objBrowser.Post("btnHidden", MarkingTests.Changes("TXTBrID", "B404"))
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B404"))
         Assert.Contains("<VALIDATIONS><MSGVALUE>Branch B404 does not exist", objBrowser.Message())
     End Sub
 
     <Fact>
     Public Sub RequestIsAddedApprovedModifiedViewedAndDeleted()
         Dim objRequest = Request("B002", "31/01/2026")
-        OnRequest("MAKER1", "N", objRequest).Tool("C")
-        Dim objMaker As NpaBrowser = OnRequest("MAKER1", "U", objRequest)
+        NpaBrowser.ActedOn("MAKER1", "M0504", "N", objRequest).Tool("C")
+        Dim objMaker As NpaBrowser = NpaBrowser.ActedOn("MAKER1", "M0504", "U", objRequest)
         objMaker.Tool("A")
         Assert.Contains("<VALIDATIONS><MSGVALUE>The maker of a record cannot approve it", objMaker.Message())
-        OnRequest("CHECKER1", "U", objRequest).Tool("A")
+        NpaBrowser.ActedOn("CHECKER1", "M0504", "U", objRequest).Tool("A")
         Assert.Equal(1L, Requests("A", "31/01/2026"))
 
-        OnRequest("MAKER1", "M", objRequest).Tool("C")
-        OnRequest("CHECKER1", "U", objRequest).Tool("A")
-        Assert.Equal("History", OnRequest("MAKER1", "H", objRequest).Text("sbRecStatus"))
+        NpaBrowser.ActedOn("MAKER1", "M0504", "M", objRequest).Tool("C")
+        NpaBrowser.ActedOn("CHECKER1", "M0504", "U", objRequest).Tool("A")
+        Assert.Equal("History", NpaBrowser.ActedOn("MAKER1", "M0504", "H", objRequest).Text("sbRecStatus"))
 
-        Dim objBrowser As NpaBrowser = OnRequest("MAKER1", "V", objRequest)
+        Dim objBrowser As NpaBrowser = NpaBrowser.ActedOn("MAKER1", "M0504", "V", objRequest)
         Assert.Contains("UL_NPAConsolidation_View.aspx", objBrowser.Url)
         Assert.Equal("31/01/2026", objBrowser.Field("TTDAsOnDate"))
+        objBrowser.Tool("M")
+        Assert.Contains("_Add.aspx", objBrowser.Url)
+        Assert.Equal("Authorised", objBrowser.Text("sbRecStatus"))
+        Assert.Equal("31/01/2026", objBrowser.Field("TTDAsOnDate"))
 
-        OnRequest("MAKER1", "M", objRequest).Tool("D")
-        OnRequest("CHECKER1", "U", objRequest).Tool("A")
+        NpaBrowser.ActedOn("MAKER1", "M0504", "M", objRequest).Tool("D")
+        NpaBrowser.ActedOn("CHECKER1", "M0504", "U", objRequest).Tool("A")
         Assert.Equal(0L, Requests("A", "31/01/2026"))
     End Sub
 
     <Fact>
     Public Sub DraftRejectClearCancelAndADateAfterTheBusinessDate()
         Dim objRequest = Request("B002", "28/02/2026")
-        OnRequest("MAKER1", "N", objRequest).Tool("F")
-        Assert.Equal("28/02/2026", OnRequest("MAKER1", "G", objRequest).Field("TTDAsOnDate"))
-        Dim objMaker As NpaBrowser = OnRequest("MAKER1", "N", objRequest)
+        NpaBrowser.ActedOn("MAKER1", "M0504", "N", objRequest).Tool("F")
+        Assert.Equal("28/02/2026", NpaBrowser.ActedOn("MAKER1", "M0504", "G", objRequest).Field("TTDAsOnDate"))
+        Dim objMaker As NpaBrowser = NpaBrowser.ActedOn("MAKER1", "M0504", "N", objRequest)
         objMaker.Tool("C")
         objMaker.Tool("L")
         Assert.Equal("", objMaker.Field("TTDAsOnDate"))
-        OnRequest("CHECKER1", "U", objRequest).Tool("R")
+        NpaBrowser.ActedOn("CHECKER1", "M0504", "U", objRequest).Tool("R")
         Assert.Equal(0L, Requests("U", "28/02/2026"))
 
-        Dim objBrowser As NpaBrowser = OnRequest("MAKER1", "N", Request("B002", "16/12/2026"))
+        Dim objBrowser As NpaBrowser = NpaBrowser.ActedOn("MAKER1", "M0504", "N", Request("B002", "16/12/2026"))
         objBrowser.Tool("C")
         Assert.Contains("<VALIDATIONS><MSGVALUE>The as-on date is after the business date", objBrowser.Message())
         Assert.Equal(0L, Requests("U", "16/12/2026"))
@@ -72,7 +69,7 @@ Public Class ConsolidationTests
 
     <Fact>
     Public Sub ExecuteStoresTheFiguresOfEachBranchAndDate()
-        Dim objBrowser As NpaBrowser = OnRequest("MAKER1", "E", Request("B001", "31/12/2025"))
+        Dim objBrowser As NpaBrowser = NpaBrowser.ActedOn("MAKER1", "M0504", "E", Request("B001", "31/12/2025"))
         Assert.Contains("<PROCESS><MSGVALUE>Branch B001 as on 31/12/2025: 3 NPA accounts, NPA amount 160000.00, real balance 230000.00", objBrowser.Message())
         objBrowser.Tool("E", Request("B001", "31/03/2025"))
         Assert.Contains("Branch B001 as on 31/03/2025: 2 NPA accounts, NPA amount 80000.00, real balance 150000.00", objBrowser.Message())
@@ -83,7 +80,7 @@ Public Class ConsolidationTests
 
     <Fact>
     Public Sub PrintOpensTheStoredConsolidation()
-        Dim objBrowser As NpaBrowser = OnRequest("MAKER1", "P", Request("B002", "30/09/2025"))
+        Dim objBrowser As NpaBrowser = NpaBrowser.ActedOn("MAKER1", "M0504", "P", Request("B002", "30/09/2025"))
         Assert.Contains("<VALIDATIONS><MSGVALUE>No consolidation is stored", objBrowser.Message())
         objBrowser.Tool("E", Request("B002", "30/09/2025"))
         objBrowser.Tool("P", Request("B002", "30/09/2025"))

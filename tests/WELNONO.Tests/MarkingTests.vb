@@ -1,29 +1,18 @@
 ''' <summary>NPA Marking (menu M0501): the entry screen and its record cycle, tried as a user would.</summary>
 Public Class MarkingTests
 
-    Friend Shared Function Changes(ParamArray arrPairs() As String) As Dictionary(Of String, String)
-        Dim objChanges As New Dictionary(Of String, String)
-        For i As Integer = 0 To arrPairs.Length - 1 Step 2
-            objChanges(arrPairs(i)) = arrPairs(i + 1)
-        Next
-        Return objChanges
-    End Function
-
     ''' <summary>The keys of an account; accounts 2xxx are of branch B002, the others of B001.</summary>
     Friend Shared Function Keys(ByVal StrAcct As String, Optional ByVal StrPrd As String = "TL") As Dictionary(Of String, String)
-        Return Changes("TXTBrID", If(StrAcct.StartsWith("2"), "B002", "B001"), "TXTPrdID", StrPrd, "TXTAcctID", StrAcct)
+        Return NpaBrowser.Changes("TXTBrID", If(StrAcct.StartsWith("2"), "B002", "B001"), "TXTPrdID", StrPrd, "TXTAcctID", StrAcct)
     End Function
 
     Friend Shared Function Entry(ByVal StrNpaDt As String, ByVal StrAmount As String, Optional ByVal StrRegDt As String = "", Optional ByVal StrRemarks As String = "") As Dictionary(Of String, String)
-        Return Changes("TTDNPADt", StrNpaDt, "TTNNPAAmount", StrAmount, "TTDRegularizeDt", StrRegDt, "MULRemarks", StrRemarks)
+        Return NpaBrowser.Changes("TTDNPADt", StrNpaDt, "TTNNPAAmount", StrAmount, "TTDRegularizeDt", StrRegDt, "MULRemarks", StrRemarks)
     End Function
 
     ''' <summary>Signs in, opens the screen and runs the action with the keys.</summary>
     Friend Shared Function OnKeys(ByVal StrUsr As String, ByVal StrLetter As String, ByVal StrAcct As String, Optional ByVal StrPrd As String = "TL") As NpaBrowser
-        Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn(StrUsr)
-        objBrowser.OpenScreen("M0501")
-        objBrowser.Tool(StrLetter, Keys(StrAcct, StrPrd))
-        Return objBrowser
+        Return NpaBrowser.ActedOn(StrUsr, "M0501", StrLetter, Keys(StrAcct, StrPrd))
     End Function
 
     ''' <summary>Adds a marking as MAKER1 and has CHECKER1 approve it.</summary>
@@ -88,11 +77,11 @@ Public Class MarkingTests
         objBrowser.Tool("C", Entry("01/11/2026", "26000"))
         Assert.Contains("<BREXCEPTIONS><MSGVALUE>The NPA amount is above the real balance of the account. Do you want to continue?", objBrowser.Message())
         Assert.Contains("'yesno'", objBrowser.Html)
-        objBrowser.Post("btnHdnErrMsg", Changes("HdnErrMsgvalue", "N"))
+        objBrowser.Post("btnHdnErrMsg", NpaBrowser.Changes("HdnErrMsgvalue", "N"))
         Assert.Equal(0L, Marking("'U'", "1009"))
 
         objBrowser.Tool("C", Entry("01/11/2026", "26000"))
-        objBrowser.Post("btnHdnErrMsg", Changes("HdnErrMsgvalue", "Y"))
+        objBrowser.Post("btnHdnErrMsg", NpaBrowser.Changes("HdnErrMsgvalue", "Y"))
         Assert.Contains("<PROCESS>", objBrowser.Message())
         Assert.Equal(26000D, CDec(DbValue("SELECT npa_amount FROM npa_marking WHERE acct_id = '1009' AND rec_status = 'U'")))
     End Sub
@@ -162,7 +151,7 @@ Public Class MarkingTests
         AddApproved("1006", "01/08/2026", "12000", "CC")
         Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn("MAKER1")
         objBrowser.OpenScreen("M0505")
-        objBrowser.Post("btnGetIt", Changes("txtGetIt", "NPAMRK~M~B001~CC~1006"))
+        objBrowser.Post("btnGetIt", NpaBrowser.Changes("txtGetIt", "NPAMRK~M~B001~CC~1006"))
         Assert.Contains("UL_NPA_Marking_Add.aspx", objBrowser.Url)
         Assert.Equal("01/08/2026", objBrowser.Field("TTDNPADt"))
         Assert.Equal("12000", objBrowser.Field("TTNNPAAmount"))

@@ -19,7 +19,7 @@ Public Class MarkingViewTests
         Assert.Contains("UL_NPA_Marking_View.aspx", objBrowser.Url)
         Assert.Equal("01/11/2026", objBrowser.Field("TTDNPADt"))
         Assert.Equal("4000", objBrowser.Field("VLBNPAAmount"))
-        Assert.True(IsDisabled(objBrowser, "TTDNPADt"))
+        Assert.True(IsDisabled(objBrowser, "TTDNPADt_TEXT"))
         Assert.True(IsDisabled(objBrowser, "MULRemarks"))
     End Sub
 
@@ -29,7 +29,7 @@ Public Class MarkingViewTests
         Dim objBrowser As NpaBrowser = ViewOf("2011")
         Assert.Equal("02/11/2026", objBrowser.Field("TTDNPADt"))
         Assert.Equal("Waman Cycles", objBrowser.Field("DTXTAcctID"))
-        Assert.True(IsDisabled(objBrowser, "TTDNPADt"))
+        Assert.True(IsDisabled(objBrowser, "TTDNPADt_TEXT"))
 
         Assert.Contains("<VALIDATIONS><MSGVALUE>No authorised record", ViewOf("2012").Message())
     End Sub
@@ -48,7 +48,7 @@ Public Class MarkingViewTests
         Assert.Contains("<PROCESS><MSGVALUE>Deletion waiting for approval", objBrowser.Message())
         For Each StrLetter As String In {"N", "C", "A", "R", "F", "E", "L", "Z", "G", "H", "U"}
             objBrowser = ViewOf("2012")
-            If "GHU".Contains(StrLetter) Then objBrowser.Post("btnGHUHidden", MarkingTests.Changes("ToolTxt", StrLetter)) Else objBrowser.Tool(StrLetter)
+            If "GHU".Contains(StrLetter) Then objBrowser.Post("btnGHUHidden", NpaBrowser.Changes("ToolTxt", StrLetter)) Else objBrowser.Tool(StrLetter)
             Assert.Contains("UL_NPA_Marking_Add.aspx", objBrowser.Url)
         Next
         Assert.Contains("<VALIDATIONS><MSGVALUE>No record with these keys is waiting", objBrowser.Message()) ' R dropped the deletion

@@ -25,6 +25,23 @@ Public Class NpaBrowser
         Return objBrowser
     End Function
 
+    ''' <summary>Field changes to post, as name, value, name, value ….</summary>
+    Public Shared Function Changes(ParamArray arrPairs() As String) As Dictionary(Of String, String)
+        Dim objChanges As New Dictionary(Of String, String)
+        For i As Integer = 0 To arrPairs.Length - 1 Step 2
+            objChanges(arrPairs(i)) = arrPairs(i + 1)
+        Next
+        Return objChanges
+    End Function
+
+    ''' <summary>Signs in, opens the screen of the menu id and runs the toolbar action with the field changes.</summary>
+    Public Shared Function ActedOn(ByVal StrUsrId As String, ByVal StrMnuId As String, ByVal StrLetter As String, ByVal objChanges As Dictionary(Of String, String)) As NpaBrowser
+        Dim objBrowser As NpaBrowser = SignedIn(StrUsrId)
+        objBrowser.OpenScreen(StrMnuId)
+        objBrowser.Tool(StrLetter, objChanges)
+        Return objBrowser
+    End Function
+
     ''' <summary>Opens a screen from the signed-in menu by its menu id.</summary>
     Public Function OpenScreen(ByVal StrMnuId As String) As String
         Open("/UI_login.aspx")

@@ -1,14 +1,6 @@
 ''' <summary>NPA Text File Generation (menu M0505), tried through the site as a user would.</summary>
 Public Class TxtFileGenerationTests
 
-    Private Shared Function Changes(ParamArray arrPairs() As String) As Dictionary(Of String, String)
-        Dim objChanges As New Dictionary(Of String, String)
-        For i As Integer = 0 To arrPairs.Length - 1 Step 2
-            objChanges(arrPairs(i)) = arrPairs(i + 1)
-        Next
-        Return objChanges
-    End Function
-
     ''' <summary>Executes with the fields given and returns the lines of the file the page opens.</summary>
     Private Shared Function Generate(ByVal objBrowser As NpaBrowser, ByVal StrLetter As String, ByVal objChanges As Dictionary(Of String, String)) As String()
         objBrowser.Tool(StrLetter, objChanges)
@@ -40,7 +32,7 @@ Public Class TxtFileGenerationTests
         Dim objTeller As NpaBrowser = NpaBrowser.SignedIn("TELLER1")
         objTeller.Open("/UL_NPATxtFileGeneration_Rpt.aspx?ACR=LPE&MID=M0505&SCR=UL_NPATxtFileGeneration_Rpt&MPT=NPA")
         Assert.Contains("<VALIDATIONS><MSGVALUE>Your job role has no access to this screen</MSGVALUE>", objTeller.Message())
-        objTeller.Post("btnHdnErrMsg", Changes("HdnErrMsgvalue", "N"))
+        objTeller.Post("btnHdnErrMsg", NpaBrowser.Changes("HdnErrMsgvalue", "N"))
         Assert.Equal("/UI_login.aspx?MENU=M05", objTeller.LinkUp())
     End Sub
 
@@ -48,31 +40,33 @@ Public Class TxtFileGenerationTests
     Public Sub ExecuteWritesOneLinePerNpaAccountInTheRange()
         Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn("MAKER1")
         objBrowser.OpenScreen("M0505")
-        Dim arrBranch() As String = Generate(objBrowser, "E", Changes("TXTBrID", "B001", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"))
+        Dim arrBranch() As String = Generate(objBrowser, "E", NpaBrowser.Changes("TXTBrID", "B001", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"))
         Assert.Equal({"B001|CC|1002|Bala Textiles|30/06/2025|80000.00|80000.00", "B001|TL|1001|Asha Traders|31/03/2025|50000.00|120000.00"}, arrBranch)
         Dim StrBranchUrl As String = objBrowser.OpenedUrl()
 
-        Dim arrAll() As String = Generate(objBrowser, "E", Changes("CHKChkAllBr", "on", "TXTBrID", "", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"))
+        Dim arrAll() As String = Generate(objBrowser, "E", NpaBrowser.Changes("CHKChkAllBr", "on", "TXTBrID", "", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"))
         Assert.Equal(arrBranch.Concat({"B002|TL|2001|Gopal Agencies|15/05/2025|90000.00|95000.00"}), arrAll)
         Assert.NotEqual(StrBranchUrl, objBrowser.OpenedUrl())
 
-        Assert.Equal(arrAll, Generate(objBrowser, "P", Changes("CHKChkAllBr", "on", "TXTBrID", "", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025")))
+        Assert.Equal(arrAll, Generate(objBrowser, "P", NpaBrowser.Changes("CHKChkAllBr", "on", "TXTBrID", "", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025")))
     End Sub
 
     <Fact>
     Public Sub BranchLookupAndValidationsGiveMessagesAndNoFile()
         Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn("MAKER1")
         objBrowser.OpenScreen("M0505")
-        objBrowser.Post("btnHidden", Changes("TXTBrID", "B002"))
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B002"))
         Assert.Equal("City Branch", objBrowser.Field("DTXTBrID"))
 
-        objBrowser.Post("btnHidden", Changes("TXTBrID", "B999"))
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B999"))
         Assert.Contains("<VALIDATIONS><MSGVALUE>Branch B999 does not exist", objBrowser.Message())
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B'9"))
+        Assert.Contains("FnDispMsg('<ERRMSG><VALIDATIONS><MSGVALUE>Branch B’9 does not exist</MSGVALUE></VALIDATIONS></ERRMSG>'", objBrowser.Html)
 
-        For Each objCase In {Changes("TXTBrID", "B999", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"),
-                             Changes("TXTBrID", "", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"),
-                             Changes("TXTBrID", "B001", "TXTFromDt", "01/02/2025", "TTDToDt", "31/01/2025"),
-                             Changes("TXTBrID", "B001", "TXTFromDt", "", "TTDToDt", "31/01/2025")}
+        For Each objCase In {NpaBrowser.Changes("TXTBrID", "B999", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"),
+                             NpaBrowser.Changes("TXTBrID", "", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"),
+                             NpaBrowser.Changes("TXTBrID", "B001", "TXTFromDt", "01/02/2025", "TTDToDt", "31/01/2025"),
+                             NpaBrowser.Changes("TXTBrID", "B001", "TXTFromDt", "", "TTDToDt", "31/01/2025")}
             objBrowser.Tool("E", objCase)
             Assert.Contains("<VALIDATIONS>", objBrowser.Message())
             Assert.Equal("", objBrowser.OpenedUrl())
@@ -83,7 +77,7 @@ Public Class TxtFileGenerationTests
     Public Sub ClearEmptiesTheFields()
         Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn("MAKER1")
         objBrowser.OpenScreen("M0505")
-        objBrowser.Post("btnHidden", Changes("TXTBrID", "B001", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025", "CHKChkAllBr", "on"))
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B001", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025", "CHKChkAllBr", "on"))
         objBrowser.Tool("L")
         Assert.Equal("", objBrowser.Field("TXTBrID"))
         Assert.Equal("", objBrowser.Field("DTXTBrID"))
@@ -96,10 +90,10 @@ Public Class TxtFileGenerationTests
     Public Sub GetItOpensTheScreenAndParentAndCloseGoUp()
         Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn("MAKER1")
         objBrowser.OpenScreen("M0505")
-        objBrowser.Post("btnGetIt", Changes("txtGetIt", "npatxt~E~N~B002~01/01/2025~31/12/2025"))
+        objBrowser.Post("btnGetIt", NpaBrowser.Changes("txtGetIt", "npatxt~E~N~B002~01/01/2025~31/12/2025"))
         Assert.Equal({"B002|TL|2001|Gopal Agencies|15/05/2025|90000.00|95000.00"}, objBrowser.GetText(objBrowser.OpenedUrl()).Split(ControlChars.Lf, StringSplitOptions.RemoveEmptyEntries))
 
-        objBrowser.Post("btnGetIt", Changes("txtGetIt", "NOSUCH"))
+        objBrowser.Post("btnGetIt", NpaBrowser.Changes("txtGetIt", "NOSUCH"))
         Assert.Contains("getElementById('txtGetIt').focus()", objBrowser.Html)
         Assert.Contains("UL_NPATxtFileGeneration_Rpt.aspx", objBrowser.Url)
 
