@@ -37,6 +37,15 @@ Public Class TxtFileGenerationTests
     End Sub
 
     <Fact>
+    Public Sub AFailingActionShowsTheErrorPage()
+        Dim objTeller As NpaBrowser = NpaBrowser.SignedIn("TELLER1")
+        objTeller.Open("/UL_NPATxtFileGeneration_Rpt.aspx?ACR=LPE&MID=M0505&SCR=UL_NPATxtFileGeneration_Rpt&MPT=NPA")
+        objTeller.Tool("E")
+        Assert.EndsWith("/Includes/TTErrPage.aspx", objTeller.Url)
+        Assert.Matches("Error \d+: ", objTeller.Text("lblErrMsg"))
+    End Sub
+
+    <Fact>
     Public Sub ExecuteWritesOneLinePerNpaAccountInTheRange()
         Dim objBrowser As NpaBrowser = NpaBrowser.SignedIn("MAKER1")
         objBrowser.OpenScreen("M0505")
