@@ -89,6 +89,7 @@ Namespace OM_NPA
             End If
             If Right(StrTag, 1) <> "C" Then Return FnRefuse("Unknown action " & StrTag)
             If Left(StrTag, 1) = "M" AndAlso Not blnAuthorised Then Return FnRefuse("No authorised record with these keys")
+            If Left(StrTag, 1) = "M" AndAlso FnRecord("U") IsNot Nothing Then Return FnRefuse("A change of this record is already waiting for approval")
             If Left(StrTag, 1) <> "M" AndAlso (blnAuthorised OrElse FnRecord("U") IsNot Nothing) Then Return FnRefuse("A record with these keys already exists")
             Dim arrRefusal() As String = FnValidate(blnAllowOverride)
             If arrRefusal IsNot Nothing Then Return arrRefusal

@@ -121,6 +121,10 @@ Public Class MarkingTests
         Assert.Contains("<PROCESS><MSGVALUE>Deletion waiting for approval", objBrowser.Message())
         Assert.Equal("Y", objBrowser.Text("sbRecModifiedStatus"))
         Assert.Equal("D", CStr(DbValue("SELECT rec_action FROM npa_marking WHERE acct_id = '1012' AND rec_status = 'U'")))
+
+        objBrowser = OnKeys("MAKER1", "M", "1012")
+        objBrowser.Tool("C", Entry("01/09/2026", "11000"))
+        Assert.Contains("<VALIDATIONS><MSGVALUE>A change of this record is already waiting for approval", objBrowser.Message())
     End Sub
 
     <Fact>
