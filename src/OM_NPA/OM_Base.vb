@@ -85,6 +85,10 @@ Namespace OM_NPA
             Return CDate(objValue).ToString(Global_asax.DateFormat, CultureInfo.InvariantCulture)
         End Function
 
+        Protected Function FnFmtAmount(ByVal objValue As Object) As String
+            Return CDec(objValue).ToString("0.00", CultureInfo.InvariantCulture)
+        End Function
+
         ''' <summary>The name of a branch, or Nothing when it does not exist.</summary>
         Protected Function FnBranchName(ByVal StrBrId As String) As String
             Return objDAL.FnGetValue("SELECT br_name FROM npa_branch WHERE br_id = @p0", StrBrId)

@@ -28,7 +28,7 @@ Namespace OM_NPA
 
         Private Function FnFigures(ByVal objRow As DataRow) As String
             Return "Branch " & CStr(objRow("br_id")) & " as on " & FnFmtDate(objRow("as_on_dt")) & ": " & CStr(objRow("npa_count")) & " NPA accounts, NPA amount " & _
-                CDec(objRow("npa_amount")).ToString("0.00", CultureInfo.InvariantCulture) & ", real balance " & CDec(objRow("real_bal")).ToString("0.00", CultureInfo.InvariantCulture)
+                FnFmtAmount(objRow("npa_amount")) & ", real balance " & FnFmtAmount(objRow("real_bal"))
         End Function
 
         Private Function FnStoredRun() As DataTable
@@ -36,8 +36,6 @@ Namespace OM_NPA
         End Function
 
         Protected Overrides Function FnExecute() As String()
-            Dim StrErr As String = FnDescribeKeys(True)
-            If StrErr IsNot Nothing Then Return FnRefuse(StrErr)
             objDAL.FnExecute(clsWELNONO.FnStmt( _
                 "INSERT INTO npa_consolidation_run (br_id, as_on_dt, npa_count, npa_amount, real_bal, run_by) " & _
                 "SELECT @p0, @p1, COUNT(*), COALESCE(SUM(npa_amount), 0), COALESCE(SUM(real_bal), 0), @p2 FROM npa_account " & _
@@ -49,8 +47,6 @@ Namespace OM_NPA
         End Function
 
         Protected Overrides Function FnPrint() As String()
-            Dim StrErr As String = FnDescribeKeys(True)
-            If StrErr IsNot Nothing Then Return FnRefuse(StrErr)
             Dim objRun As DataTable = FnStoredRun()
             If objRun.Rows.Count = 0 Then Return FnRefuse("No consolidation is stored for this branch and date")
             FnSetFld("URL", FnWriteReport("NPA_Consolidation_" & FnFld("BrID"), {FnFigures(objRun.Rows(0)), _

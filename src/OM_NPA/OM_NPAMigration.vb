@@ -27,8 +27,6 @@ Namespace OM_NPA
 
         ''' <summary>The branch's authorised markings with NPA date in the range, not yet applied when blnPending.</summary>
         Private Function FnMarkings(ByVal blnPending As Boolean) As DataTable
-            Dim StrErr As String = FnDescribeKeys(True)
-            If StrErr IsNot Nothing Then Return Nothing
             Return objDAL.FnGetDataTable("SELECT rec_id, br_id, prd_id, acct_id, npa_dt, npa_amount, applied_dt FROM npa_marking " & _
                 "WHERE rec_status = 'A' AND br_id = @p0 AND npa_dt BETWEEN @p1 AND @p2 AND (NOT @p3 OR applied_dt IS NULL) " & _
                 "ORDER BY prd_id, acct_id", FnDbValue(KeyFields(0)), FnDbValue(KeyFields(1)), FnDbValue(KeyFields(2)), blnPending)
@@ -36,7 +34,6 @@ Namespace OM_NPA
 
         Protected Overrides Function FnExecute() As String()
             Dim objRows As DataTable = FnMarkings(True)
-            If objRows Is Nothing Then Return FnRefuse(FnDescribeKeys(True))
             Dim arrStmts As New List(Of Object())
             For Each objRow As DataRow In objRows.Rows
                 arrStmts.Add(clsWELNONO.FnStmt("UPDATE npa_account SET acct_status = 'NPA', npa_date = @p0, npa_amount = @p1 WHERE br_id = @p2 AND prd_id = @p3 AND acct_id = @p4", _
@@ -49,11 +46,10 @@ Namespace OM_NPA
 
         Protected Overrides Function FnPrint() As String()
             Dim objRows As DataTable = FnMarkings(False)
-            If objRows Is Nothing Then Return FnRefuse(FnDescribeKeys(True))
             Dim arrLines As New List(Of String) From {"Authorised NPA markings of branch " & FnFld("BrID") & " from " & FnFld("FromDt") & " to " & FnFld("ToDt")}
             For Each objRow As DataRow In objRows.Rows
                 arrLines.Add(String.Join("|", objRow("prd_id"), objRow("acct_id"), FnFmtDate(objRow("npa_dt")), _
-                    CDec(objRow("npa_amount")).ToString("0.00", CultureInfo.InvariantCulture), If(IsDBNull(objRow("applied_dt")), "pending", "migrated")))
+                    FnFmtAmount(objRow("npa_amount")), If(IsDBNull(objRow("applied_dt")), "pending", "migrated")))
             Next
             FnSetFld("URL", FnWriteReport("NPA_Migration_" & FnFld("BrID"), arrLines), "TBLCONTROLDEF")
             Return FnReply(True)

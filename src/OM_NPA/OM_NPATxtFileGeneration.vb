@@ -47,8 +47,8 @@ Namespace OM_NPA
             Dim arrLines As New List(Of String)
             For Each objRow As DataRow In objRows.Rows
                 arrLines.Add(String.Join("|", objRow("br_id"), objRow("prd_id"), objRow("acct_id"), objRow("acct_name"), _
-                    FnFmtDate(objRow("npa_date")), CDec(objRow("npa_amount")).ToString("0.00", CultureInfo.InvariantCulture), _
-                    CDec(objRow("real_bal")).ToString("0.00", CultureInfo.InvariantCulture)))
+                    FnFmtDate(objRow("npa_date")), FnFmtAmount(objRow("npa_amount")), _
+                    FnFmtAmount(objRow("real_bal"))))
             Next
             FnSetFld("URL", FnWriteReport("NPA_" & If(blnAllBr, "ALL", StrBrId) & "_" & dtFrom.ToString("yyyyMMdd") & "_" & dtTo.ToString("yyyyMMdd"), arrLines), "TBLCONTROLDEF")
             Return FnReply(True, "PROCESS", "NPA text file written with " & arrLines.Count & " accounts")

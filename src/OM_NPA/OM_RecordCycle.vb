@@ -26,6 +26,7 @@ Namespace OM_NPA
         Protected MustOverride Function FnDescribeKeys(ByVal blnRequired As Boolean) As String
         ''' <summary>The rules checked on C; Nothing when they hold, else the refusal (BREXCEPTIONS for an overridable warning).</summary>
         Protected MustOverride Function FnValidate(ByVal blnAllowOverride As Boolean) As String()
+        ''' <summary>Execute (E) and Print (P); the keys are checked and described before they run.</summary>
         Protected MustOverride Function FnExecute() As String()
         Protected MustOverride Function FnPrint() As String()
 
@@ -67,6 +68,8 @@ Namespace OM_NPA
         Public Function FnSetToDB(ByVal StrXml As String, ByVal blnAllowOverride As Boolean) As String()
             FnLoad(StrXml)
             Dim StrTag As String = FnEnt("evOprtnTag")
+            Dim StrErr As String = FnDescribeKeys(True)
+            If StrErr IsNot Nothing Then Return FnRefuse(StrErr)
             Select Case StrTag
                 Case "A"
                     Return FnApprove()
@@ -80,8 +83,6 @@ Namespace OM_NPA
                 Case "P"
                     Return FnPrint()
             End Select
-            Dim StrErr As String = FnDescribeKeys(True)
-            If StrErr IsNot Nothing Then Return FnRefuse(StrErr)
             Dim blnAuthorised As Boolean = FnRecord("A") IsNot Nothing
             If Right(StrTag, 1) = "F" Then
                 FnStore("F", Nothing)
