@@ -52,6 +52,7 @@ Public Class UI_login
 
     ''' <summary>Lists the screens of the user's job role, or only those of the menu MENU.</summary>
     Private Sub ProcShowMenu()
+        Session.Remove("BtnTriggered") ' the menu is the page Parent, Close and Up go to: it takes their flag
         Dim StrMenu As String = Request.QueryString("MENU") & ""
         Dim objMenus As DataTable = ObjWELNONO.FnGetDataTable(OM_MainPage.MenuColumns & _
             "JOIN npa_role_menu r ON r.mnu_id = m.mnu_id AND r.job_role = @p0 " & _

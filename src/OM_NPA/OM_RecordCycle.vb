@@ -95,6 +95,7 @@ Namespace OM_NPA
             Dim arrRefusal() As String = FnValidate(blnAllowOverride)
             If arrRefusal IsNot Nothing Then Return arrRefusal
             FnStore("U", If(blnAuthorised, "M", "N"))
+            objDAL.FnExecute(FnStmtWithKeys("DELETE FROM " & RecTable & " WHERE rec_status = @p0 AND " & FnKeyWhere(1), "F"))
             Return FnDone("Stored, waiting for approval", "Unauthorised")
         End Function
 

@@ -111,6 +111,9 @@ Public Class MarkingTests
         Assert.Equal("05/11/2026", objBrowser.Field("TTDNPADt"))
         Assert.Equal("1500", objBrowser.Field("TTNNPAAmount"))
         Assert.Equal(StrRemarks, objBrowser.Field("MULRemarks"))
+        objBrowser.Tool("C")
+        Assert.Contains("<PROCESS><MSGVALUE>Stored, waiting for approval", objBrowser.Message())
+        Assert.Contains("<VALIDATIONS><MSGVALUE>No draft with these keys", OnKeys("MAKER1", "G", "1011").Message())
     End Sub
 
     <Fact>

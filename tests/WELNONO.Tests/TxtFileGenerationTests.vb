@@ -110,6 +110,9 @@ Public Class TxtFileGenerationTests
         Assert.Equal("/UI_login.aspx?MENU=M05", objBrowser.LinkUp())
         objBrowser.Post("BtnClose")
         Assert.Equal("/UI_login.aspx", objBrowser.LinkUp())
+        objBrowser.OpenScreen("M0501")
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B001"))
+        Assert.Equal("Main Branch", objBrowser.Field("DTXTBrID"))
     End Sub
 
 End Class
