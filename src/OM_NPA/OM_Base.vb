@@ -85,6 +85,11 @@ Namespace OM_NPA
             Return CDate(objValue).ToString(Global_asax.DateFormat, CultureInfo.InvariantCulture)
         End Function
 
+        ''' <summary>A date and time as the status bar and the reports show it.</summary>
+        Protected Function FnFmtTime(ByVal objValue As Object) As String
+            Return CDate(objValue).ToString(Global_asax.DateFormat & " HH:mm", CultureInfo.InvariantCulture)
+        End Function
+
         Protected Function FnFmtAmount(ByVal objValue As Object) As String
             Return CDec(objValue).ToString("0.00", CultureInfo.InvariantCulture)
         End Function

@@ -69,11 +69,16 @@ Namespace OM_NPA
         Protected Overrides Function FnExecute() As String()
             Dim objRec As DataRow = FnRecord("A")
             If objRec Is Nothing Then Return FnRefuse("Only an authorised marking can be executed")
-            objDAL.FnExecute( _
+            objDAL.FnExecute(FnApplyStmts(objRec))
+            Return FnReply(True, "PROCESS", "Account " & CStr(objRec("acct_id")) & " is marked NPA")
+        End Function
+
+        ''' <summary>The statements that apply an authorised marking row to its account (status NPA with the marking's date and amount) and mark it applied.</summary>
+        Friend Shared Function FnApplyStmts(ByVal objRec As DataRow) As Object()()
+            Return { _
                 clsWELNONO.FnStmt("UPDATE npa_account SET acct_status = 'NPA', npa_date = @p0, npa_amount = @p1 WHERE br_id = @p2 AND prd_id = @p3 AND acct_id = @p4", _
                                   objRec("npa_dt"), objRec("npa_amount"), objRec("br_id"), objRec("prd_id"), objRec("acct_id")), _
-                clsWELNONO.FnStmt("UPDATE npa_marking SET applied_dt = now() WHERE rec_id = @p0", objRec("rec_id")))
-            Return FnReply(True, "PROCESS", "Account " & CStr(objRec("acct_id")) & " is marked NPA")
+                clsWELNONO.FnStmt("UPDATE npa_marking SET applied_dt = now() WHERE rec_id = @p0", objRec("rec_id"))}
         End Function
 
         Protected Overrides Function FnPrint() As String()

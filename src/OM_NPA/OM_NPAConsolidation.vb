@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports WELNONO.DAL_WELNONO
 
 Namespace OM_NPA
@@ -50,7 +49,7 @@ Namespace OM_NPA
             Dim objRun As DataTable = FnStoredRun()
             If objRun.Rows.Count = 0 Then Return FnRefuse("No consolidation is stored for this branch and date")
             FnSetFld("URL", FnWriteReport("NPA_Consolidation_" & FnFld("BrID"), {FnFigures(objRun.Rows(0)), _
-                "Run by " & CStr(objRun.Rows(0)("run_by")) & " at " & CDate(objRun.Rows(0)("run_at")).ToString(Global_asax.DateFormat & " HH:mm", CultureInfo.InvariantCulture)}), "TBLCONTROLDEF")
+                "Run by " & CStr(objRun.Rows(0)("run_by")) & " at " & FnFmtTime(objRun.Rows(0)("run_at"))}), "TBLCONTROLDEF")
             Return FnReply(True)
         End Function
 

@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports WELNONO.DAL_WELNONO
-
 Namespace OM_NPA
 
     ''' <summary>
@@ -36,9 +33,7 @@ Namespace OM_NPA
             Dim objRows As DataTable = FnMarkings(True)
             Dim arrStmts As New List(Of Object())
             For Each objRow As DataRow In objRows.Rows
-                arrStmts.Add(clsWELNONO.FnStmt("UPDATE npa_account SET acct_status = 'NPA', npa_date = @p0, npa_amount = @p1 WHERE br_id = @p2 AND prd_id = @p3 AND acct_id = @p4", _
-                                               objRow("npa_dt"), objRow("npa_amount"), objRow("br_id"), objRow("prd_id"), objRow("acct_id")))
-                arrStmts.Add(clsWELNONO.FnStmt("UPDATE npa_marking SET applied_dt = now() WHERE rec_id = @p0", objRow("rec_id")))
+                arrStmts.AddRange(OM_Marking.FnApplyStmts(objRow))
             Next
             If arrStmts.Count > 0 Then objDAL.FnExecute(arrStmts.ToArray())
             Return FnReply(True, "PROCESS", objRows.Rows.Count & " NPA markings migrated")

@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports WELNONO.DAL_WELNONO
 
 Namespace OM_NPA
@@ -83,19 +82,18 @@ Namespace OM_NPA
                 Case "P"
                     Return FnPrint()
             End Select
-            Dim blnAuthorised As Boolean = FnRecord("A") IsNot Nothing
             If Right(StrTag, 1) = "F" Then
                 FnStore("F", Nothing)
                 Return FnDone("Draft stored", "Draft")
             End If
+            Dim blnAuthorised As Boolean = FnRecord("A") IsNot Nothing
             If Right(StrTag, 1) <> "C" Then Return FnRefuse("Unknown action " & StrTag)
             If Left(StrTag, 1) = "M" AndAlso Not blnAuthorised Then Return FnRefuse("No authorised record with these keys")
             If Left(StrTag, 1) = "M" AndAlso FnRecord("U") IsNot Nothing Then Return FnRefuse("A change of this record is already waiting for approval")
             If Left(StrTag, 1) <> "M" AndAlso (blnAuthorised OrElse FnRecord("U") IsNot Nothing) Then Return FnRefuse("A record with these keys already exists")
             Dim arrRefusal() As String = FnValidate(blnAllowOverride)
             If arrRefusal IsNot Nothing Then Return arrRefusal
-            FnStore("U", If(blnAuthorised, "M", "N"))
-            objDAL.FnExecute(FnStmtWithKeys("DELETE FROM " & RecTable & " WHERE rec_status = @p0 AND " & FnKeyWhere(1), "F"))
+            FnStore("U", If(blnAuthorised, "M", "N"), "F")
             Return FnDone("Stored, waiting for approval", "Unauthorised")
         End Function
 
@@ -154,8 +152,8 @@ Namespace OM_NPA
                 .Rows.Cast(Of DataRow)().Select(Function(objRow) CStr(objRow(0))).ToArray()
         End Function
 
-        ''' <summary>Stores the screen's record with the status (replacing one of that status), maker evUsrId.</summary>
-        Private Sub FnStore(ByVal StrStatus As String, ByVal StrAction As String)
+        ''' <summary>Stores the screen's record with the status, maker evUsrId, replacing the record of that status and those of the statuses arrAlsoReplaced.</summary>
+        Private Sub FnStore(ByVal StrStatus As String, ByVal StrAction As String, ByVal ParamArray arrAlsoReplaced() As String)
             Dim arrCols As New List(Of String)
             Dim arrValues As New List(Of Object)
             For Each StrSpec As String In KeyFields.Concat(DataFields)
@@ -164,7 +162,7 @@ Namespace OM_NPA
             Next
             arrValues.AddRange({StrStatus, StrAction, FnEnt("evUsrId")})
             arrCols.AddRange({"rec_status", "rec_action", "maker_id"})
-            objDAL.FnExecute(FnStmtWithKeys("DELETE FROM " & RecTable & " WHERE rec_status = @p0 AND " & FnKeyWhere(1), StrStatus), _
+            objDAL.FnExecute(FnStmtWithKeys("DELETE FROM " & RecTable & " WHERE rec_status = ANY(@p0) AND " & FnKeyWhere(1), arrAlsoReplaced.Append(StrStatus).ToArray()), _
                 clsWELNONO.FnStmt("INSERT INTO " & RecTable & " (" & String.Join(", ", arrCols) & ") VALUES (" & _
                                   String.Join(", ", arrValues.Select(Function(objValue, i) "@p" & i)) & ")", arrValues.ToArray()))
         End Sub
@@ -196,7 +194,7 @@ Namespace OM_NPA
             FnSetEnt("evRecStatus", FnStatusName(StrStatus))
             FnSetEnt("evRecModifiedStatus", If(StrWaiting = "D", "Y", ""))
             FnSetEnt("evModifiedBy", CStr(objRec("maker_id")))
-            FnSetEnt("evModifiedDate", CDate(objRec("maker_dt")).ToString(Global_asax.DateFormat & " HH:mm", CultureInfo.InvariantCulture))
+            FnSetEnt("evModifiedDate", FnFmtTime(objRec("maker_dt")))
         End Sub
 
         Private Function FnRecordAction(ByVal StrStatus As String) As String
@@ -218,7 +216,7 @@ Namespace OM_NPA
             If StrStatus IsNot Nothing Then
                 FnSetEnt("evRecStatus", StrStatus)
                 FnSetEnt("evModifiedBy", FnEnt("evUsrId"))
-                FnSetEnt("evModifiedDate", Now.ToString(Global_asax.DateFormat & " HH:mm", CultureInfo.InvariantCulture))
+                FnSetEnt("evModifiedDate", FnFmtTime(Now))
             End If
             Return FnReply(True, "PROCESS", StrText)
         End Function
