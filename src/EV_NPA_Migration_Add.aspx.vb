@@ -43,9 +43,9 @@ Partial Public Class UL_NPA_Migration_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & AccessRights & "&MID=" & PId & "&SCR=" & ScrId & "&MPT=" & MenuPath & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(AccessRights) & "&MID=" & HttpUtility.UrlEncode(PId) & "&SCR=" & HttpUtility.UrlEncode(ScrId) & "&MPT=" & HttpUtility.UrlEncode(MenuPath) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) & "&CHILD=" & "YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & AccessRights & "&MID=" & PId & "&SCR=" & ScrId & "&MPT=" & MenuPath & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(AccessRights) & "&MID=" & HttpUtility.UrlEncode(PId) & "&SCR=" & HttpUtility.UrlEncode(ScrId) & "&MPT=" & HttpUtility.UrlEncode(MenuPath) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", "G")
@@ -63,9 +63,9 @@ Partial Public Class UL_NPA_Migration_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & AccessRights & "&MID=" & PId & "&SCR=" & ScrId & "&MPT=" & MenuPath & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(AccessRights) & "&MID=" & HttpUtility.UrlEncode(PId) & "&SCR=" & HttpUtility.UrlEncode(ScrId) & "&MPT=" & HttpUtility.UrlEncode(MenuPath) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) & "&CHILD=" & "YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & AccessRights & "&MID=" & PId & "&SCR=" & ScrId & "&MPT=" & MenuPath & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(AccessRights) & "&MID=" & HttpUtility.UrlEncode(PId) & "&SCR=" & HttpUtility.UrlEncode(ScrId) & "&MPT=" & HttpUtility.UrlEncode(MenuPath) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", "H")
@@ -83,9 +83,9 @@ Partial Public Class UL_NPA_Migration_Add
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If IsChildPage Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & AccessRights & "&MID=" & PId & "&SCR=" & ScrId & "&MPT=" & MenuPath & "&SCRTYP=" & StrScrType & "&CHILD=" & "YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(AccessRights) & "&MID=" & HttpUtility.UrlEncode(PId) & "&SCR=" & HttpUtility.UrlEncode(ScrId) & "&MPT=" & HttpUtility.UrlEncode(MenuPath) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) & "&CHILD=" & "YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & AccessRights & "&MID=" & PId & "&SCR=" & ScrId & "&MPT=" & MenuPath & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(AccessRights) & "&MID=" & HttpUtility.UrlEncode(PId) & "&SCR=" & HttpUtility.UrlEncode(ScrId) & "&MPT=" & HttpUtility.UrlEncode(MenuPath) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", "U")
@@ -253,7 +253,7 @@ Partial Public Class UL_NPA_Migration_Add
                         StrDefFocus = "ok"
                         StrDefEvent = "ok"
                     Case "C", "A", "E"
-                        If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions")) Then
+                        If FnIsMsgTypeExist(StrRtnErrMsg, UCase("BRExceptions")) Then
 
                             StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", objTdll.FNReadResource("P038", strlang, "MSG"))
                             StrBtnType = "yesno"
@@ -283,7 +283,7 @@ Partial Public Class UL_NPA_Migration_Add
                 FnRetriveFromDs()
             Else
                 StrChkMeth = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & HttpUtility.JavaScriptStringEncode(StrBtnType) & "', 'Alert',true,'" & HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & HttpUtility.JavaScriptStringEncode(StrDefEvent) & "','" & HttpUtility.JavaScriptStringEncode(StrMsgBoxCaption) & "');"
-                If AfterTbAction = True And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+                If AfterTbAction = True And FnIsMsgTypeExist(StrRtnErrMsg, UCase("Process")) Then
                     If Me.ViewState.Item("ScrType") <> Nothing Then
                         ScrType = Me.ViewState.Item("ScrType")
                     Else
@@ -297,7 +297,7 @@ Partial Public Class UL_NPA_Migration_Add
                     HdnScrType.Value = Trim(ScrType)
                     StrChkMeth = StrChkMeth + "FnAfterTBaction('" & Trim(ScrType) & "');"
 
-                ElseIf FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+                ElseIf FnIsMsgTypeExist(StrRtnErrMsg, UCase("Validations")) Then
                     ToolTxt.Value = Me.ViewState.Item("PreTBAction")
                     If Me.ViewState.Item("ScrType") <> Nothing Then
                         ScrType = Me.ViewState.Item("ScrType")

@@ -48,9 +48,9 @@ Partial Public Class UL_NPAConsolidation_Add
                     AsgnDsfldsintoSession()
 
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrSId & "&SCR=" & StrScr + "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType + "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrSId & "&SCR=" & StrScr + "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                     End If
                 Else
 
@@ -69,9 +69,9 @@ Partial Public Class UL_NPAConsolidation_Add
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrSId & "&SCR=" & StrScr + "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType + "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrSId & "&SCR=" & StrScr + "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "H")
@@ -91,9 +91,9 @@ Partial Public Class UL_NPAConsolidation_Add
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrSId & "&SCR=" & StrScr + "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType + "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrSId & "&SCR=" & StrScr + "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                     End If
 
                 Else
@@ -250,7 +250,7 @@ Partial Public Class UL_NPAConsolidation_Add
                         DefFocus = "ok"
                         DefEvent = "ok"
                     Case "C", "A", "E"
-                        If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions")) Then
+                        If FnIsMsgTypeExist(StrRtnErrMsg, UCase("BRExceptions")) Then
                             StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", objTdll.FNReadResource("P038", strlang, "MSG"))
                             BtnType = "yesno"
                             DefFocus = "yes"
@@ -280,7 +280,7 @@ Partial Public Class UL_NPAConsolidation_Add
             End If
             MsgStr = "<SCRIPT language='javascript'>FnDispMsg('" + System.Web.HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) + "','','','" + _
                         System.Web.HttpUtility.JavaScriptStringEncode(BtnType) + "', 'Alert',true,'" + System.Web.HttpUtility.JavaScriptStringEncode(DefFocus) + "','" + System.Web.HttpUtility.JavaScriptStringEncode(DefEvent) + "','" + System.Web.HttpUtility.JavaScriptStringEncode(ChildMsg) + "');"
-            If AfterTbAction = True And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+            If AfterTbAction = True And FnIsMsgTypeExist(StrRtnErrMsg, UCase("Process")) Then
                 If (ViewState("ScrType") <> Nothing) Then
                     ScrType = ViewState("ScrType")
                 Else
@@ -292,7 +292,7 @@ Partial Public Class UL_NPAConsolidation_Add
                 End If
                 HdnScrType.Value = Trim(ScrType)
                 MsgStr = MsgStr + "FnAfterTBaction('" + Trim(ScrType) + "');"
-            ElseIf FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+            ElseIf FnIsMsgTypeExist(StrRtnErrMsg, UCase("Validations")) Then
                 ToolTxt.Value = ViewState("PreTBAction")
                 If (ViewState("ScrType") <> Nothing) Then
                     ScrType = ViewState("ScrType")

@@ -409,7 +409,7 @@ Partial Public Class UL_NPAConsolidation_Add
             ' BRExceptions. The previous toolbar action is then rerun with blnAllowOverride set,
             ' and this flag lasts only for this request. The hidden value is cleared so the
             ' override is not applied again.
-            If StrVal = "Y" And Me.FnIsMsgTypeExist(UCase(Me.ViewState("StrRtnErrMsg")), UCase("BRExceptions")) Then
+            If StrVal = "Y" And Me.FnIsMsgTypeExist(Me.ViewState("StrRtnErrMsg"), UCase("BRExceptions")) Then
                 blnAllowOverride = True
                 FnChangeColValues("evOprtnTag", Me.ViewState("PreTBAction"), False)
                 FnToolbarActions(ToolTxt.Value.Trim, True)
@@ -459,7 +459,7 @@ Partial Public Class UL_NPAConsolidation_Add
                 ' Under Cancel, a "Process" message answered "N" cancels the record. Otherwise,
                 ' when a child page exists, the page falls back to modify mode.
                 If ToolTxt.Value = "C" Then 'If Cancel modifications performed ,wont perform process operation any more.
-                    If Me.FnIsMsgTypeExist(UCase(Me.ViewState("StrRtnErrMsg")), UCase("Process")) Then
+                    If Me.FnIsMsgTypeExist(Me.ViewState("StrRtnErrMsg"), UCase("Process")) Then
                         If StrVal = "N" Then
                             blnHasProcessEx = True
 

@@ -57,7 +57,7 @@ Partial Public Class UL_NPA_Marking_Add
 
             blnCancel = False
             strActionYN = HdnErrMsgvalue.Value
-            If strActionYN = "Y" And FnIsMsgTypeExist(UCase(ViewState("StrRtnErrMsg")), UCase("BRExceptions")) Then
+            If strActionYN = "Y" And FnIsMsgTypeExist(ViewState("StrRtnErrMsg"), UCase("BRExceptions")) Then
                 blnAllowOverride = True
                 FnChangeColValues("evOprtnTag", ViewState("PreTBAction"), False)
                 FnToolbarActions(ToolTxt.Value.Trim, True)
@@ -97,7 +97,7 @@ Partial Public Class UL_NPA_Marking_Add
 
                 If Me.ViewState("IsFromEvent") <> "True" Then
                     If ToolTxt.Value = "C" Then
-                        If Me.FnIsMsgTypeExist(UCase(ViewState("StrRtnErrMsg")), UCase("Process")) Then
+                        If Me.FnIsMsgTypeExist(ViewState("StrRtnErrMsg"), UCase("Process")) Then
                             If strActionYN = "N" Then
                                 blnCancel = True
                             Else
@@ -307,20 +307,20 @@ Partial Public Class UL_NPA_Marking_Add
 
             dsMnuDet = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
 
-            If dsMnuDet.Tables.Count > 0 Then
+            If dsMnuDet.Tables.Count > 0 AndAlso dsMnuDet.Tables(0).Rows.Count > 0 Then
                 drTemp = dsMnuDet.Tables(0).Rows(0)
                 strHidVal = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(drTemp("MId").Trim, "String") + "|"
+                HdnPageQryStrVal.Value = FnChkDBNull(drTemp("MId"), "String").Trim + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("ScrId").Trim, "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("ScrId"), "String").Trim + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("MenuPath").Trim, "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("MenuPath"), "String").Trim + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("AccessRights").Trim, "String")
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("AccessRights"), "String").Trim
 
-                strLink = FnChkDBNull(drTemp("link").Trim, "String")
-                strMnuType = FnChkDBNull(drTemp("MnuType").Trim, "String")
+                strLink = FnChkDBNull(drTemp("link"), "String").Trim
+                strMnuType = FnChkDBNull(drTemp("MnuType"), "String").Trim
 
                 If strMnuType = "M" Then
                     strMnuPath = strLink
@@ -359,20 +359,20 @@ Partial Public Class UL_NPA_Marking_Add
 
             dsMnuDet = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
 
-            If dsMnuDet.Tables.Count > 0 Then
+            If dsMnuDet.Tables.Count > 0 AndAlso dsMnuDet.Tables(0).Rows.Count > 0 Then
                 drTemp = dsMnuDet.Tables(0).Rows(0)
                 strHidVal = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(drTemp("MId").Trim, "String") + "|"
+                HdnPageQryStrVal.Value = FnChkDBNull(drTemp("MId"), "String").Trim + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("ScrId").Trim, "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("ScrId"), "String").Trim + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("MenuPath").Trim, "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("MenuPath"), "String").Trim + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("AccessRights").Trim, "String")
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("AccessRights"), "String").Trim
 
-                strLink = FnChkDBNull(drTemp("link").Trim, "String")
-                strMnuType = FnChkDBNull(drTemp("MnuType").Trim, "String")
+                strLink = FnChkDBNull(drTemp("link"), "String").Trim
+                strMnuType = FnChkDBNull(drTemp("MnuType"), "String").Trim
 
                 If strMnuType = "M" Then
                     strMnuPath = strLink

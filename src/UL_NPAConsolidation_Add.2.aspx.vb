@@ -121,15 +121,15 @@ Partial Public Class UL_NPAConsolidation_Add
         Try
             DsUpMenuDtl = New DataSet
             DsUpMenuDtl = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If DsUpMenuDtl.Tables.Count > 0 Then
+            If DsUpMenuDtl.Tables.Count > 0 AndAlso DsUpMenuDtl.Tables(0).Rows.Count > 0 Then
                 Row = DsUpMenuDtl.Tables(0).Rows(0)
                 HdnPrvPgQryStrVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(Row.Item("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("AccessRights").Trim, "String")
-                StrMnuLnk = FnChkDBNull(Row.Item("link").Trim, "String")
-                StrMnuTyp = FnChkDBNull(Row.Item("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(Row.Item("MId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("ScrId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("MenuPath"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("AccessRights"), "String").Trim
+                StrMnuLnk = FnChkDBNull(Row.Item("link"), "String").Trim
+                StrMnuTyp = FnChkDBNull(Row.Item("MnuType"), "String").Trim
                 If StrMnuTyp = "M" Then
                     LnkFrOMMenu = StrMnuLnk
                 Else
@@ -154,15 +154,15 @@ Partial Public Class UL_NPAConsolidation_Add
         Try
             DsTopMenuDtl = New DataSet
             DsTopMenuDtl = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If DsTopMenuDtl.Tables.Count > 0 Then
+            If DsTopMenuDtl.Tables.Count > 0 AndAlso DsTopMenuDtl.Tables(0).Rows.Count > 0 Then
                 Row = DsTopMenuDtl.Tables(0).Rows(0)
                 HdnPrvPgQryStrVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(Row.Item("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("AccessRights").Trim, "String")
-                StrMnuLnk = FnChkDBNull(Row.Item("link").Trim, "String")
-                StrMnuTyp = FnChkDBNull(Row.Item("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(Row.Item("MId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("ScrId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("MenuPath"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("AccessRights"), "String").Trim
+                StrMnuLnk = FnChkDBNull(Row.Item("link"), "String").Trim
+                StrMnuTyp = FnChkDBNull(Row.Item("MnuType"), "String").Trim
                 If StrMnuTyp = "M" Then
                     LnkFrOMMenu = StrMnuLnk
                 Else

@@ -254,7 +254,7 @@ Partial Public Class UL_NPAConsolidation_Add
             Dim xmlParentNode As XmlNode
             Dim strCtlName As String
             Dim strXPath As String
-            Dim strPNme As String
+            Dim strPNme As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             For iCount = 0 To DView.Count - 1
                 strCtlName = Mid(DView.Item(iCount).Item("Name"), strPNme.Length + 2)
                 strXPath = "DETAIL/Table[PageCtlName='" & strCtlName & "']/PageCtlName"

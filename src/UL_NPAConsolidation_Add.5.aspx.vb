@@ -377,7 +377,7 @@ Partial Class UL_NPAConsolidation_Add
                         Me.TTDAsOnDate.Text = arr(4).ToString
                 End Select
             Next
-            If arr.Length > 1 Then
+            If arr.Length > 2 Then
                 ' The action "C" drives the toolbar as "M" while ToolTxt keeps "C". An empty
                 ' action becomes "Z". Every branch calls FnToolbarActions, so setting the key
                 ' fields first lets the toolbar act on filled controls.
@@ -393,7 +393,7 @@ Partial Class UL_NPAConsolidation_Add
                         FnToolbarActions(ToolTxt.Value, True)
                 End Select
             Else
-                ' With a single part there is no action at all, so ToolTxt is set to "Z" without
+                ' With fewer than three parts there is no action at all, so ToolTxt is set to "Z" without
                 ' running the toolbar.
                 ToolTxt.Value = "Z"
             End If

@@ -460,15 +460,15 @@ Partial Class UL_NPATxtFileGeneration_Rpt
         Try
             objDs = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, _
                                                    FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If objDs.Tables.Count > 0 Then
+            If objDs.Tables.Count > 0 AndAlso objDs.Tables(0).Rows.Count > 0 Then
                 Dim StrMenuDetl As DataRow = objDs.Tables(0).Rows(0)
                 StrOldQryString = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId").Trim, "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId").Trim, "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath").Trim, "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights").Trim, "String")
-                strUrl = FnChkDBNull(StrMenuDetl.Item("link").Trim, "String")
-                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId"), "String").Trim & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId"), "String").Trim & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath"), "String").Trim & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights"), "String").Trim
+                strUrl = FnChkDBNull(StrMenuDetl.Item("link"), "String").Trim
+                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType"), "String").Trim
                 If StrMnuType = "M" Then
                     strTempUrl = strUrl
                 Else
@@ -494,15 +494,15 @@ Partial Class UL_NPATxtFileGeneration_Rpt
         Try
             objDs = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, _
                                                    FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If objDs.Tables.Count > 0 Then
+            If objDs.Tables.Count > 0 AndAlso objDs.Tables(0).Rows.Count > 0 Then
                 Dim StrMenuDetl As DataRow = objDs.Tables(0).Rows(0)
                 StrOldQryString = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId").Trim, "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId").Trim, "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath").Trim, "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights").Trim, "String")
-                strUrl = FnChkDBNull(StrMenuDetl.Item("link").Trim, "String")
-                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId"), "String").Trim & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId"), "String").Trim & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath"), "String").Trim & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights"), "String").Trim
+                strUrl = FnChkDBNull(StrMenuDetl.Item("link"), "String").Trim
+                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType"), "String").Trim
                 If StrMnuType = "M" Then
                     strTempUrl = strUrl
                 Else
@@ -718,7 +718,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
 
     Private Sub ProcAsgnCaptn(ByRef xmlDoc As XmlDocument, ByVal DView As DataView)
         Dim i As Integer
-        Dim strStr As String
+        Dim strStr As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Dim strFinStr As String
         Dim objXMLNodeList As XmlNodeList
         Dim objXMLNode As XmlNode
@@ -951,8 +951,8 @@ Partial Class UL_NPATxtFileGeneration_Rpt
                 End Select
             End If
 
-            strScpt = "<SCRIPT language='javascript'>FnDispMsg('" & StrRtnErrMsg & "','','','" & StrBtnType & "', 'Alert',true,'" & StrDefFocus & "','" & StrDefEvent & "');"
-            If AfterTbAction And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+            strScpt = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & HttpUtility.JavaScriptStringEncode(StrBtnType) & "', 'Alert',true,'" & HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & HttpUtility.JavaScriptStringEncode(StrDefEvent) & "');"
+            If AfterTbAction And FnIsMsgTypeExist(StrRtnErrMsg, UCase("Process")) Then
                 If (ViewState("ScrType") <> Nothing) Then
                     strScrType = ViewState("ScrType")
                 Else
@@ -960,7 +960,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
                 End If
                 HdnScrType.Value = Trim(strScrType)
                 strScpt = strScpt & "FnAfterTBaction('" & Trim(strScrType) & "');"
-            ElseIf FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+            ElseIf FnIsMsgTypeExist(StrRtnErrMsg, UCase("Validations")) Then
                 ToolTxt.Value = ViewState("PreTBAction")
                 If (ViewState("ScrType") <> Nothing) Then
                     strScrType = ViewState("ScrType")
@@ -1261,7 +1261,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
                         TTDToDt.Text = SplittedValues(6).ToString
                 End Select
             Next
-            If SplittedValues.Length > 1 Then
+            If SplittedValues.Length > 2 Then
                 Select Case SplittedValues(2)
                     Case "E"
                         ToolTxt.Value = SplittedValues(2)

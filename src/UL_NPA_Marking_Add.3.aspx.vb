@@ -535,7 +535,7 @@ Partial Public Class UL_NPA_Marking_Add
         Dim IntCtr As Integer
         Dim oNodes As XmlNodeList
         Dim oNode As XmlNode
-        Dim StrCtlPrefix As String
+        Dim StrCtlPrefix As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
 
         Try
             IntRcvCnt = DView.Count - 1

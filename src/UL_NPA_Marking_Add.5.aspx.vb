@@ -209,7 +209,7 @@ Partial Public Class UL_NPA_Marking_Add
                         DefFocusBtn = "ok"
                         DefEvent = "ok"
                     Case "C", "A", "E"
-                        If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions")) Then
+                        If FnIsMsgTypeExist(StrRtnErrMsg, UCase("BRExceptions")) Then
                             StrRtnErrMsg = FnSetTagValue(StrRtnErrMsg, "MSGVALUE", objTdll.FNReadResource("P038", strlang, "MSG"))
                             BtnType = "yesno"
                             DefFocusBtn = "yes"
@@ -244,7 +244,7 @@ Partial Public Class UL_NPA_Marking_Add
                         StrOnClickEvent & "');"
                 Dim ScrType As String
 
-                If AfterTbAction And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+                If AfterTbAction And FnIsMsgTypeExist(StrRtnErrMsg, UCase("Process")) Then
                     If Not ViewState("ScrType") = Nothing Then
                         ScrType = ViewState("ScrType")
                     ElseIf blnHasChildPage Then
@@ -254,7 +254,7 @@ Partial Public Class UL_NPA_Marking_Add
                     End If
                     HdnScrType.Value = Trim(ScrType)
                     StrScript &= "FnAfterTBaction('" & Trim(ScrType) & "');"
-                ElseIf FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+                ElseIf FnIsMsgTypeExist(StrRtnErrMsg, UCase("Validations")) Then
                     ToolTxt.Value = ViewState("PreTBAction")
                     If Not ViewState("ScrType") = Nothing Then
                         ScrType = ViewState("ScrType")

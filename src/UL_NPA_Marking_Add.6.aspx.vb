@@ -402,7 +402,7 @@ Partial Public Class UL_NPA_Marking_Add
                 End Select
             Next
 
-            If KeyVal.Length > 1 Then
+            If KeyVal.Length > 2 Then
                 Select Case KeyVal(2)
                     ' Action "C" is shown as "C" in ToolTxt, but the toolbar is set up as for "M".
                     Case "C"
@@ -417,7 +417,7 @@ Partial Public Class UL_NPA_Marking_Add
                         FnToolbarActions(ToolTxt.Value, True)
                 End Select
             Else
-                ' With a single item there is no action, so only ToolTxt is set to "Z". No toolbar
+                ' With fewer than three items there is no action, so only ToolTxt is set to "Z". No toolbar
                 ' actions run in this case.
                 ToolTxt.Value = "Z"
 

@@ -23,7 +23,7 @@ Partial Public Class UL_NPA_Marking_View
 
             'Check if the user has requested to override the business rule error
             strOPErrMsg = HdnErrMsgvalue.Value
-            If strOPErrMsg = "Y" And FnIsMsgTypeExist(UCase(ViewState("StrRtnErrMsg")), UCase("BRExceptions")) Then
+            If strOPErrMsg = "Y" And FnIsMsgTypeExist(ViewState("StrRtnErrMsg"), UCase("BRExceptions")) Then
                 blnAllowOverride = True
                 FnChangeColValues("evOprtnTag", CStr(ViewState("PreTBAction")), False)
                 FnToolbarActions(ToolTxt.Value.Trim, True)
@@ -62,7 +62,7 @@ Partial Public Class UL_NPA_Marking_View
 
             If ViewState("IsFromEvent") <> "True" Then
                 If ToolTxt.Value = "C" Then
-                    If (FnIsMsgTypeExist(UCase(ViewState("StrRtnErrMsg")), UCase("Process"))) Then
+                    If (FnIsMsgTypeExist(ViewState("StrRtnErrMsg"), UCase("Process"))) Then
 
                         If strOPErrMsg = "N" Then
                             flag = True
@@ -256,20 +256,20 @@ Partial Public Class UL_NPA_Marking_View
             dsBtnUp = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), CStr(Session("evUsrId")), CStr(Session("evJobRole")))
 
 
-            If dsBtnUp.Tables.Count > 0 Then
+            If dsBtnUp.Tables.Count > 0 AndAlso dsBtnUp.Tables(0).Rows.Count > 0 Then
 
                 drBtnUp = dsBtnUp.Tables(0).Rows(0)
 
                 strTemp = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(drBtnUp.Item("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("AccessRights").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(drBtnUp.Item("MId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("ScrId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("MenuPath"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("AccessRights"), "String").Trim
 
 
-                StrLink = FnChkDBNull(drBtnUp.Item("link").Trim, "String")
-                strMnuType = FnChkDBNull(drBtnUp.Item("MnuType").Trim, "String")
+                StrLink = FnChkDBNull(drBtnUp.Item("link"), "String").Trim
+                strMnuType = FnChkDBNull(drBtnUp.Item("MnuType"), "String").Trim
                 If strMnuType = "M" Then
                     StrCompletePath = StrLink
                 Else
@@ -301,19 +301,19 @@ Partial Public Class UL_NPA_Marking_View
 
             dsBtnClose = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), CStr(Session("evUsrId")), CStr(Session("evJobRole")))
 
-            If dsBtnClose.Tables.Count > 0 Then
+            If dsBtnClose.Tables.Count > 0 AndAlso dsBtnClose.Tables(0).Rows.Count > 0 Then
 
                 drBtnClose = dsBtnClose.Tables(0).Rows(0)
 
                 strTemp = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(drBtnClose.Item("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("AccessRights").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(drBtnClose.Item("MId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("ScrId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("MenuPath"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("AccessRights"), "String").Trim
 
-                StrLink = FnChkDBNull(drBtnClose.Item("link").Trim, "String")
-                strMnuType = FnChkDBNull(drBtnClose.Item("MnuType").Trim, "String")
+                StrLink = FnChkDBNull(drBtnClose.Item("link"), "String").Trim
+                strMnuType = FnChkDBNull(drBtnClose.Item("MnuType"), "String").Trim
                 If strMnuType = "M" Then
                     StrCompletePath = StrLink
                 Else

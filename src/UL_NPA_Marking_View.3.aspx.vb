@@ -735,7 +735,7 @@ Partial Public Class UL_NPA_Marking_View
         Dim j As Integer
         Dim CtlsOfTypes As XmlNodeList
         Dim nodeFound As XmlNode
-        Dim PageID As String
+        Dim PageID As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Dim StrFindCmd As String
         Try
             j = DView.Count - 1

@@ -252,7 +252,7 @@ Partial Class UL_NPA_Marking_View
                         StrDefFocus = "ok"
                         StrDefEvent = "ok"
                     Case "C", "A", "E"
-                        If FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("BRExceptions")) Then
+                        If FnIsMsgTypeExist(StrRtnErrMsg, UCase("BRExceptions")) Then
                             StrRtnErrMsg = (FnSetTagValue(StrRtnErrMsg, "MSGVALUE", objTdll.FNReadResource("P038", strlang, "MSG")))
                             strMsgBoxType = "yesno"
                             StrDefFocus = "yes"
@@ -280,9 +280,9 @@ Partial Class UL_NPA_Marking_View
                 FnRetriveFromDs()
             Else
                 StrScript = "<SCRIPT language='javascript'>" _
-                            & "FnDispMsg('" & StrRtnErrMsg & "','','','" & strMsgBoxType & "', 'Alert',true,'" & StrDefFocus & "','" & StrDefEvent & "','" & Check & "');"
+                            & "FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & HttpUtility.JavaScriptStringEncode(strMsgBoxType) & "', 'Alert',true,'" & HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & HttpUtility.JavaScriptStringEncode(StrDefEvent) & "','" & HttpUtility.JavaScriptStringEncode(Check) & "');"
                 Dim StrTmpScrType As String
-                If AfterTbAction And FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Process")) Then
+                If AfterTbAction And FnIsMsgTypeExist(StrRtnErrMsg, UCase("Process")) Then
                     If ViewState("ScrType") <> Nothing Then
                         StrTmpScrType = ViewState("ScrType")
                     Else
@@ -294,7 +294,7 @@ Partial Class UL_NPA_Marking_View
                     End If
                     HdnScrType.Value = Trim(StrTmpScrType)
                     StrScript += "FnAfterTBaction('" & Trim(StrTmpScrType) & "');"
-                ElseIf FnIsMsgTypeExist(UCase(StrRtnErrMsg), UCase("Validations")) Then
+                ElseIf FnIsMsgTypeExist(StrRtnErrMsg, UCase("Validations")) Then
                     ToolTxt.Value = ViewState("PreTBAction")
                     If ViewState("ScrType") <> Nothing Then
                         StrTmpScrType = ViewState("ScrType")

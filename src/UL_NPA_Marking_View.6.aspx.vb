@@ -430,7 +430,7 @@ Partial Public Class UL_NPA_Marking_View
                 End Select
             Next
 
-            If strKeyFields.Length > 1 Then
+            If strKeyFields.Length > 2 Then
                 Select Case strKeyFields(2)
                     ' "C" is kept in ToolTxt, but the toolbar action runs as "M". An empty action
                     ' becomes "Z".
@@ -445,8 +445,8 @@ Partial Public Class UL_NPA_Marking_View
                         FnToolbarActions(ToolTxt.Value, True)
                 End Select
             Else
-                ' With no separator in KeyWords, ToolTxt is set to "Z", but no toolbar action is
-                ' run.
+                ' With fewer than two separators in KeyWords, ToolTxt is set to "Z", but no toolbar
+                ' action is run.
                 ToolTxt.Value = "Z"
             End If
         Catch

@@ -424,7 +424,7 @@ Partial Public Class UL_NPA_Migration_Add
             ' A "Y" answer to a BR exception allows the override for this request only, since
             ' Page_Unload clears the flag. The operation tag goes back to the previous toolbar
             ' action, and that action is rerun.
-            If ErrorAction = "Y" And FnIsMsgTypeExist(UCase(ViewState("StrRtnErrMsg")), UCase("BRExceptions")) Then
+            If ErrorAction = "Y" And FnIsMsgTypeExist(ViewState("StrRtnErrMsg"), UCase("BRExceptions")) Then
                 blnAllowOverride = True
                 FnChangeColValues("evOprtnTag", CStr(ViewState("PreTBAction")), False)
                 FnToolbarActions(ToolTxt.Value.Trim, True)
@@ -465,7 +465,7 @@ Partial Public Class UL_NPA_Migration_Add
                 ' other answer on a page with a child page keeps the current operation tag and
                 ' sets the previous action to "M".
                 If ToolTxt.Value = "C" Then
-                    If FnIsMsgTypeExist(UCase(ViewState("StrRtnErrMsg")), UCase("Process")) Then
+                    If FnIsMsgTypeExist(ViewState("StrRtnErrMsg"), UCase("Process")) Then
                         If ErrorAction = "N" Then
                             ProcessAfterError = True
                         Else

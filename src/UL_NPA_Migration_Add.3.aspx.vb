@@ -97,20 +97,20 @@ Partial Public Class UL_NPA_Migration_Add
         Try
             Dim dsUpMenu As New DataSet()
             dsUpMenu = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString(), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), CStr(Session("evUsrId")), CStr(Session("evJobRole")))
-            If dsUpMenu.Tables.Count > 0 Then
+            If dsUpMenu.Tables.Count > 0 AndAlso dsUpMenu.Tables(0).Rows.Count > 0 Then
                 With dsUpMenu.Tables(0).Rows(0)
                     Dim strMnuType As String
                     Dim strMnuPath As String
                     Dim strUpScript As String
                     Dim strPagePath As String
                     Dim strOldPageHdnValue As String = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights").Trim, "String")
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String").Trim + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String").Trim + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String").Trim + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String").Trim
 
-                    strPagePath = FnChkDBNull(.Item("link").Trim, "String")
-                    strMnuType = FnChkDBNull(.Item("MnuType").Trim, "String")
+                    strPagePath = FnChkDBNull(.Item("link"), "String").Trim
+                    strMnuType = FnChkDBNull(.Item("MnuType"), "String").Trim
 
                     If strMnuType = "M" Then
                         strMnuPath = strPagePath
@@ -132,20 +132,20 @@ Partial Public Class UL_NPA_Migration_Add
             Dim dsUpMenu As New DataSet()
             dsUpMenu = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString(), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), CStr(Session("evUsrId")), CStr(Session("evJobRole")))
 
-            If dsUpMenu.Tables.Count > 0 Then
+            If dsUpMenu.Tables.Count > 0 AndAlso dsUpMenu.Tables(0).Rows.Count > 0 Then
                 With dsUpMenu.Tables(0).Rows(0)
                     Dim strMnuType As String
                     Dim strMnuPath As String
                     Dim strUpScript As String
                     Dim strPagePath As String
                     Dim strOldPageHdnValue As String = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights").Trim, "String")
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String").Trim + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String").Trim + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String").Trim + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String").Trim
 
-                    strPagePath = FnChkDBNull(.Item("link").Trim, "String")
-                    strMnuType = FnChkDBNull(.Item("MnuType").Trim, "String")
+                    strPagePath = FnChkDBNull(.Item("link"), "String").Trim
+                    strMnuType = FnChkDBNull(.Item("MnuType"), "String").Trim
 
                     If strMnuType = "M" Then
                         strMnuPath = strPagePath

@@ -333,7 +333,7 @@ Partial Public Class UL_NPA_Migration_Add
         'This Function is to loop through the delivery channel table and assign the local caption
         Dim strPath As String
         Dim TmpNode As XmlNode
-        Dim Prefix As String
+        Dim Prefix As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Dim NodeList As XmlNodeList
         Dim intCnt As Integer
         Try

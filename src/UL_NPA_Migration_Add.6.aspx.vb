@@ -297,7 +297,7 @@ Partial Public Class UL_NPA_Migration_Add
 
             Next
             '-------------------------
-            If arrKeyValues.Length > 1 Then
+            If arrKeyValues.Length > 2 Then
                 Select Case arrKeyValues(2)
                     Case "C"
                         ToolTxt.Value = arrKeyValues(2)

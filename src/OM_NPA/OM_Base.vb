@@ -59,9 +59,8 @@ Namespace OM_NPA
         ''' <summary>A message as the pages read it: &lt;ERRMSG&gt;&lt;TYPE&gt;&lt;MSGVALUE&gt;text&lt;/MSGVALUE&gt;&lt;/TYPE&gt;&lt;/ERRMSG&gt;.</summary>
         Public Shared Function FnMsgXml(ByVal StrType As String, ByVal StrText As String) As String
             Dim objDoc As New XmlDocument
-            ' Some pages put the message into a single-quoted script string as it is: no ' or line break.
             objDoc.AppendChild(objDoc.CreateElement("ERRMSG")).AppendChild(objDoc.CreateElement(StrType)) _
-                .AppendChild(objDoc.CreateElement("MSGVALUE")).InnerText = StrText.Replace("'", "’").Replace(vbCr, " ").Replace(vbLf, " ")
+                .AppendChild(objDoc.CreateElement("MSGVALUE")).InnerText = StrText
             Return objDoc.OuterXml
         End Function
 

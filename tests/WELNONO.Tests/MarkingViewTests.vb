@@ -32,6 +32,8 @@ Public Class MarkingViewTests
         Assert.True(IsDisabled(objBrowser, "TTDNPADt_TEXT"))
 
         Assert.Contains("<VALIDATIONS><MSGVALUE>No authorised record", ViewOf("2012").Message())
+        objBrowser.Tool("V", NpaBrowser.Changes("TXTBrID", "B'1"))
+        Assert.Contains("<VALIDATIONS><MSGVALUE>Branch B'1 does not exist", objBrowser.Message())
     End Sub
 
     <Fact>

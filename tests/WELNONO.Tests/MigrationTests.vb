@@ -18,6 +18,8 @@ Public Class MigrationTests
         Assert.Equal("City Branch", objBrowser.Field("DTXTBrID"))
         objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B404"))
         Assert.Contains("<VALIDATIONS><MSGVALUE>Branch B404 does not exist", objBrowser.Message())
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B&4"))
+        Assert.Contains("<VALIDATIONS><MSGVALUE>Branch B&amp;4 does not exist", objBrowser.Message())
     End Sub
 
     <Fact>

@@ -97,9 +97,9 @@ Public Class NpaBrowser
         Return WebUtility.HtmlDecode(Regex.Match(Html, "id=""" & StrId & """[^>]*>([^<]*)<").Groups(1).Value)
     End Function
 
-    ''' <summary>The message the page shows with FnDispMsg, "" when none.</summary>
+    ''' <summary>The message the page shows with FnDispMsg (its first argument, a well-formed script string), "" when none.</summary>
     Public Function Message() As String
-        Return Regex.Unescape(Regex.Match(Html, "FnDispMsg\('(.*?)',").Groups(1).Value)
+        Return Regex.Unescape(Regex.Match(Html, "FnDispMsg\('((?:[^'\\]|\\.)*)',").Groups(1).Value)
     End Function
 
     ''' <summary>The address the page opens with window.open, "" when none.</summary>

@@ -69,8 +69,8 @@ Public Class TxtFileGenerationTests
 
         objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B999"))
         Assert.Contains("<VALIDATIONS><MSGVALUE>Branch B999 does not exist", objBrowser.Message())
-        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B'9"))
-        Assert.Contains("FnDispMsg('<ERRMSG><VALIDATIONS><MSGVALUE>Branch B’9 does not exist</MSGVALUE></VALIDATIONS></ERRMSG>'", objBrowser.Html)
+        objBrowser.Post("btnHidden", NpaBrowser.Changes("TXTBrID", "B'&9"))
+        Assert.Contains("<VALIDATIONS><MSGVALUE>Branch B'&amp;9 does not exist</MSGVALUE>", objBrowser.Message())
 
         For Each objCase In {NpaBrowser.Changes("TXTBrID", "B999", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"),
                              NpaBrowser.Changes("TXTBrID", "", "TXTFromDt", "01/01/2025", "TTDToDt", "31/12/2025"),
