@@ -311,16 +311,16 @@ Partial Public Class UL_NPA_Marking_Add
                 drTemp = dsMnuDet.Tables(0).Rows(0)
                 strHidVal = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(drTemp("MId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value = FnChkDBNull(drTemp("MId"), "String") + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("ScrId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("ScrId"), "String") + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("MenuPath"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("MenuPath"), "String") + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("AccessRights"), "String").Trim
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("AccessRights"), "String")
 
-                strLink = FnChkDBNull(drTemp("link"), "String").Trim
-                strMnuType = FnChkDBNull(drTemp("MnuType"), "String").Trim
+                strLink = FnChkDBNull(drTemp("link"), "String")
+                strMnuType = FnChkDBNull(drTemp("MnuType"), "String")
 
                 If strMnuType = "M" Then
                     strMnuPath = strLink
@@ -363,16 +363,16 @@ Partial Public Class UL_NPA_Marking_Add
                 drTemp = dsMnuDet.Tables(0).Rows(0)
                 strHidVal = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(drTemp("MId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value = FnChkDBNull(drTemp("MId"), "String") + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("ScrId"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("ScrId"), "String") + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("MenuPath"), "String").Trim + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("MenuPath"), "String") + "|"
 
-                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("AccessRights"), "String").Trim
+                HdnPageQryStrVal.Value += FnChkDBNull(drTemp("AccessRights"), "String")
 
-                strLink = FnChkDBNull(drTemp("link"), "String").Trim
-                strMnuType = FnChkDBNull(drTemp("MnuType"), "String").Trim
+                strLink = FnChkDBNull(drTemp("link"), "String")
+                strMnuType = FnChkDBNull(drTemp("MnuType"), "String")
 
                 If strMnuType = "M" Then
                     strMnuPath = strLink

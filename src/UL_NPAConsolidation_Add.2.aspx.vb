@@ -124,12 +124,12 @@ Partial Public Class UL_NPAConsolidation_Add
             If DsUpMenuDtl.Tables.Count > 0 AndAlso DsUpMenuDtl.Tables(0).Rows.Count > 0 Then
                 Row = DsUpMenuDtl.Tables(0).Rows(0)
                 HdnPrvPgQryStrVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(Row.Item("MId"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("ScrId"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("MenuPath"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("AccessRights"), "String").Trim
-                StrMnuLnk = FnChkDBNull(Row.Item("link"), "String").Trim
-                StrMnuTyp = FnChkDBNull(Row.Item("MnuType"), "String").Trim
+                HdnPageQryStrVal.Value = FnChkDBNull(Row.Item("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("AccessRights"), "String")
+                StrMnuLnk = FnChkDBNull(Row.Item("link"), "String")
+                StrMnuTyp = FnChkDBNull(Row.Item("MnuType"), "String")
                 If StrMnuTyp = "M" Then
                     LnkFrOMMenu = StrMnuLnk
                 Else
@@ -157,12 +157,12 @@ Partial Public Class UL_NPAConsolidation_Add
             If DsTopMenuDtl.Tables.Count > 0 AndAlso DsTopMenuDtl.Tables(0).Rows.Count > 0 Then
                 Row = DsTopMenuDtl.Tables(0).Rows(0)
                 HdnPrvPgQryStrVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(Row.Item("MId"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("ScrId"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("MenuPath"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("AccessRights"), "String").Trim
-                StrMnuLnk = FnChkDBNull(Row.Item("link"), "String").Trim
-                StrMnuTyp = FnChkDBNull(Row.Item("MnuType"), "String").Trim
+                HdnPageQryStrVal.Value = FnChkDBNull(Row.Item("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(Row.Item("AccessRights"), "String")
+                StrMnuLnk = FnChkDBNull(Row.Item("link"), "String")
+                StrMnuTyp = FnChkDBNull(Row.Item("MnuType"), "String")
                 If StrMnuTyp = "M" Then
                     LnkFrOMMenu = StrMnuLnk
                 Else

@@ -463,12 +463,12 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             If objDs.Tables.Count > 0 AndAlso objDs.Tables(0).Rows.Count > 0 Then
                 Dim StrMenuDetl As DataRow = objDs.Tables(0).Rows(0)
                 StrOldQryString = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId"), "String").Trim & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId"), "String").Trim & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath"), "String").Trim & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights"), "String").Trim
-                strUrl = FnChkDBNull(StrMenuDetl.Item("link"), "String").Trim
-                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType"), "String").Trim
+                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights"), "String")
+                strUrl = FnChkDBNull(StrMenuDetl.Item("link"), "String")
+                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType"), "String")
                 If StrMnuType = "M" Then
                     strTempUrl = strUrl
                 Else
@@ -497,12 +497,12 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             If objDs.Tables.Count > 0 AndAlso objDs.Tables(0).Rows.Count > 0 Then
                 Dim StrMenuDetl As DataRow = objDs.Tables(0).Rows(0)
                 StrOldQryString = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId"), "String").Trim & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId"), "String").Trim & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath"), "String").Trim & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights"), "String").Trim
-                strUrl = FnChkDBNull(StrMenuDetl.Item("link"), "String").Trim
-                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType"), "String").Trim
+                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights"), "String")
+                strUrl = FnChkDBNull(StrMenuDetl.Item("link"), "String")
+                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType"), "String")
                 If StrMnuType = "M" Then
                     strTempUrl = strUrl
                 Else

@@ -262,14 +262,14 @@ Partial Public Class UL_NPA_Marking_View
 
                 strTemp = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(drBtnUp.Item("MId"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("ScrId"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("MenuPath"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("AccessRights"), "String").Trim
+                HdnPageQryStrVal.Value = FnChkDBNull(drBtnUp.Item("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnUp.Item("AccessRights"), "String")
 
 
-                StrLink = FnChkDBNull(drBtnUp.Item("link"), "String").Trim
-                strMnuType = FnChkDBNull(drBtnUp.Item("MnuType"), "String").Trim
+                StrLink = FnChkDBNull(drBtnUp.Item("link"), "String")
+                strMnuType = FnChkDBNull(drBtnUp.Item("MnuType"), "String")
                 If strMnuType = "M" Then
                     StrCompletePath = StrLink
                 Else
@@ -307,13 +307,13 @@ Partial Public Class UL_NPA_Marking_View
 
                 strTemp = HdnPageQryStrVal.Value
 
-                HdnPageQryStrVal.Value = FnChkDBNull(drBtnClose.Item("MId"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("ScrId"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("MenuPath"), "String").Trim + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("AccessRights"), "String").Trim
+                HdnPageQryStrVal.Value = FnChkDBNull(drBtnClose.Item("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drBtnClose.Item("AccessRights"), "String")
 
-                StrLink = FnChkDBNull(drBtnClose.Item("link"), "String").Trim
-                strMnuType = FnChkDBNull(drBtnClose.Item("MnuType"), "String").Trim
+                StrLink = FnChkDBNull(drBtnClose.Item("link"), "String")
+                strMnuType = FnChkDBNull(drBtnClose.Item("MnuType"), "String")
                 If strMnuType = "M" Then
                     StrCompletePath = StrLink
                 Else

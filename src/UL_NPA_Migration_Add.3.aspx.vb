@@ -104,13 +104,13 @@ Partial Public Class UL_NPA_Migration_Add
                     Dim strUpScript As String
                     Dim strPagePath As String
                     Dim strOldPageHdnValue As String = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String").Trim + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String").Trim + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String").Trim + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String").Trim
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
 
-                    strPagePath = FnChkDBNull(.Item("link"), "String").Trim
-                    strMnuType = FnChkDBNull(.Item("MnuType"), "String").Trim
+                    strPagePath = FnChkDBNull(.Item("link"), "String")
+                    strMnuType = FnChkDBNull(.Item("MnuType"), "String")
 
                     If strMnuType = "M" Then
                         strMnuPath = strPagePath
@@ -139,13 +139,13 @@ Partial Public Class UL_NPA_Migration_Add
                     Dim strUpScript As String
                     Dim strPagePath As String
                     Dim strOldPageHdnValue As String = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String").Trim + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String").Trim + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String").Trim + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String").Trim
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
 
-                    strPagePath = FnChkDBNull(.Item("link"), "String").Trim
-                    strMnuType = FnChkDBNull(.Item("MnuType"), "String").Trim
+                    strPagePath = FnChkDBNull(.Item("link"), "String")
+                    strMnuType = FnChkDBNull(.Item("MnuType"), "String")
 
                     If strMnuType = "M" Then
                         strMnuPath = strPagePath
