@@ -98,6 +98,15 @@ Namespace OM_NPA
             Return objDAL.FnGetValue("SELECT br_name FROM npa_branch WHERE br_id = @p0", StrBrId)
         End Function
 
+        ''' <summary>Fills DBrID with the name of the branch in BrID ("" when none is entered); the refusal message when the branch does not exist, else Nothing.</summary>
+        Protected Function FnDescribeBranch(ByVal StrTable As String) As String
+            FnSetFld("DBrID", "", StrTable)
+            If FnFld("BrID", StrTable) = "" Then Return Nothing
+            FnSetFld("DBrID", FnBranchName(FnFld("BrID", StrTable)), StrTable)
+            If FnFld("DBrID", StrTable) = "" Then Return "Branch " & FnFld("BrID", StrTable) & " does not exist"
+            Return Nothing
+        End Function
+
         ''' <summary>Writes a file under the served folder Reports and returns its address.</summary>
         Protected Function FnWriteReport(ByVal StrName As String, ByVal arrLines As IEnumerable(Of String)) As String
             Dim StrFile As String = StrName & "_" & Now.ToString("yyyyMMddHHmmssfff", CultureInfo.InvariantCulture) & ".txt"

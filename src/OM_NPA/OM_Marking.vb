@@ -20,16 +20,14 @@ Namespace OM_NPA
             Dim StrBrId As String = FnFld("BrID", FldTable)
             Dim StrPrdId As String = FnFld("PrdID", FldTable)
             Dim StrAcctId As String = FnFld("AcctID", FldTable)
-            For Each StrFld As String In {"DBrID", "DPrdID", "DAcctID"}
+            For Each StrFld As String In {"DPrdID", "DAcctID"}
                 FnSetFld(StrFld, "", FldTable)
             Next
             FnSetFld("AccStatus", "", "LON_tInstEnt")
             FnSetFld("RealBal", 0, "TBLCONTROL")
             FnSetFld("ShadowBal", 0, "TBLCONTROL")
-            If StrBrId <> "" Then
-                FnSetFld("DBrID", FnBranchName(StrBrId), FldTable)
-                If FnFld("DBrID", FldTable) = "" Then Return "Branch " & StrBrId & " does not exist"
-            End If
+            Dim StrErr As String = FnDescribeBranch(FldTable)
+            If StrErr IsNot Nothing Then Return StrErr
             If StrPrdId <> "" Then
                 FnSetFld("DPrdID", objDAL.FnGetValue("SELECT prd_desc FROM npa_product WHERE prd_id = @p0", StrPrdId), FldTable)
                 If FnFld("DPrdID", FldTable) = "" Then Return "Product " & StrPrdId & " does not exist"

@@ -18,11 +18,8 @@ Namespace OM_NPA
         ''' <summary>Leaving the branch field fills the branch name.</summary>
         Public Function FnCallFrmUIEvent(ByVal StrXml As String, ByVal StrCtlName As String, ByVal StrEventName As String, ByVal blnAllowOverride As Boolean) As String()
             FnLoad(StrXml)
-            FnSetFld("DBrID", "")
-            If FnFld("BrID") = "" Then Return FnReply(True)
-            Dim StrName As String = FnBranchName(FnFld("BrID"))
-            If StrName Is Nothing Then Return FnRefuse("Branch " & FnFld("BrID") & " does not exist")
-            FnSetFld("DBrID", StrName)
+            Dim StrErr As String = FnDescribeBranch("TBLCONTROL")
+            If StrErr IsNot Nothing Then Return FnRefuse(StrErr)
             Return FnReply(True)
         End Function
 

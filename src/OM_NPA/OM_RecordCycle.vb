@@ -223,13 +223,9 @@ Namespace OM_NPA
 
         ''' <summary>Fills the branch name; the branch and the date fields named must be valid when given or required.</summary>
         Protected Function FnDescribeBranchAndDates(ByVal blnRequired As Boolean, ByVal ParamArray arrDates() As String) As String
-            FnSetFld("DBrID", "", FldTable)
-            If FnFld("BrID", FldTable) <> "" Then
-                FnSetFld("DBrID", FnBranchName(FnFld("BrID", FldTable)), FldTable)
-                If FnFld("DBrID", FldTable) = "" Then Return "Branch " & FnFld("BrID", FldTable) & " does not exist"
-            ElseIf blnRequired Then
-                Return "Enter the branch"
-            End If
+            Dim StrErr As String = FnDescribeBranch(FldTable)
+            If StrErr IsNot Nothing Then Return StrErr
+            If blnRequired AndAlso FnFld("BrID", FldTable) = "" Then Return "Enter the branch"
             Dim dtValue As Date
             For Each StrFld As String In arrDates
                 If (blnRequired OrElse FnFld(StrFld, FldTable) <> "") AndAlso Not FnDate(FnFld(StrFld, FldTable), dtValue) Then
