@@ -6,9 +6,7 @@ Imports System.Web.UI
 Imports System.Web
 Imports WELNONOFRW.FRW.TTDeveloper
 Imports WELNONOFRW.FRW.TTAuditTrail
-Imports WELNONOFRW.FRW.TTAuthorize
 Imports System.Web.HttpServerUtility
-Imports WELNONOFRW.FRW.TTFunctions.UIFunctions
 
 Partial Public Class UL_NPA_Migration_Add
     Inherits System.Web.UI.Page

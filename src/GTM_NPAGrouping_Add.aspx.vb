@@ -1,13 +1,9 @@
-Imports WELNONO.ClsGTM_NPAGroupingAdd
 Imports System.Xml
 Imports System.Web.UI.Control
 Imports System.Web.UI.Page
 Imports System.Data.SqlClient
 Imports Microsoft.VisualBasic
-Imports WELNONO.ClsNPA_BS_NPA_QueryResponse
-Imports WELNONO.UL_NPAConsolidationPForm_BS
 Imports WELNONO.UL_NPAConsolidation_Add
-Imports WELNONO.UL_NPAConsolidation_BS
 
 Partial Public Class UL_NPAConsolidation_Add
     Inherits System.Web.UI.Page

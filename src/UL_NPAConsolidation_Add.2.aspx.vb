@@ -7,11 +7,7 @@ Imports System
 Imports System.Data.SqlClient
 Imports System.Math
 
-Imports TTControl.WebUtils
-Imports Oracle.DataAccess.Client
-Imports Oracle.DataAccess.Types
 
-Imports OM_NPA.GlobalApp.GlobalClass
 Imports System.Web.HttpServerUtility
 Imports Microsoft.VisualBasic
 

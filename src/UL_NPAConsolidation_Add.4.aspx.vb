@@ -1,20 +1,12 @@
-Imports OMLib.OMSystemDefaultFields
 Imports System
 Imports System.Data.OleDb
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.Page
 Imports System.Web
-Imports TTAuditTrail
-Imports TTSessionVariables
-Imports TTSystemdefaults
-Imports TTUtils
-Imports TTGlobalList
-Imports OMLib
 
 
 Imports TTDateWeb
-Imports TTDateWeb.General
 
 
 Partial Public Class UL_NPAConsolidation_Add

@@ -1,7 +1,6 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.HttpContext
-Imports System.Web.HttpUnhandledExceptionEventArgs
 Imports System.Web.HttpServerUtility
 Imports Microsoft.VisualBasic
 Imports System.Web.UI.HtmlControls

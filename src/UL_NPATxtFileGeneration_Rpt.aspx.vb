@@ -11,7 +11,6 @@ Imports System.Xml.XPath
 Imports WELNONOFRW.FRW
 Imports WELNONOFRW.FRW.TTErrorHandler
 Imports WELNONO.OM_NPA
-Imports TTDateWeb.TTControl.TTControlDTO
 Imports TTDateWeb.TTControl.TTDateWeb
 
 

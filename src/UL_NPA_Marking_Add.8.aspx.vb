@@ -1,6 +1,5 @@
 Imports System.Data.OleDb
 Imports System.Web.UI
-Imports TTFnBusinessLayer
 
 Partial Public Class UL_NPA_Marking_Add
     Inherits System.Web.UI.Page

@@ -1,4 +1,3 @@
-Imports WELNONOFRW.Tax.Tax_Functions
 Imports System.Xml
 Imports WELNONOFRW.FRW.TTAuditTrail
 Imports WELNONO.SAM

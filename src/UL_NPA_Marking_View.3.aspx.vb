@@ -7,8 +7,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports Microsoft.VisualBasic
-Imports com.FlexCube.OM
-Imports SPProcessor
 #End Region
 
 

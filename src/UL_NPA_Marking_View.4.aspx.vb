@@ -1,8 +1,6 @@
 Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
 Imports System
-Imports OM_NPA.OM_Silent
-Imports OM_NPA.BS_Silent
 Imports System.Web.UI
 Imports WELNONOFRW.FRW
 Imports System.Web

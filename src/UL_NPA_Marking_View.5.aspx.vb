@@ -4,14 +4,9 @@ Imports System.Web.UI
 Imports System.Web.UI.Page
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
-Imports OM_NPA
-Imports OM_NPA.OMGlobals
-Imports OSControls
-Imports OSControls.clsOSControels
 Imports WELNONOFRW.FRW
 Imports System.Array
 Imports System.Exception
-Imports WELNONOFRW.FRW.TTExceptionHandler
 
 Partial Class UL_NPA_Marking_View
     Inherits System.Web.UI.Page

@@ -1,7 +1,6 @@
 #Region " Namespace Imports "
 
 Imports System.Xml
-Imports OM_NPA.NPA
 
 #End Region
 Partial Public Class UL_NPA_Marking_View

@@ -7,9 +7,6 @@ Imports System.Net.Mail
 
 Imports TTtext
 
-Imports WELNONO.clsGeneral
-Imports WELNONO.clsOrgManagementFunctions
-Imports WELNONO.clsActionLogic
 
 Partial Public Class UL_NPA_Marking_View
     Inherits System.Web.UI.Page

@@ -5,7 +5,6 @@ Imports System
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports OM_NPA
 
 #End Region
 

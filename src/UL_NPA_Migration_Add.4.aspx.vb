@@ -9,7 +9,6 @@ Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports System.Xml
 Imports System.Xml.XPath
-Imports TTDateWeb.WebControls
 Imports System.Data.OleDb
 
 Imports WELNONOFRW

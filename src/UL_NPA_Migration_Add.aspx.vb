@@ -1,20 +1,14 @@
 Imports System.Data.SqlClient
-Imports TTMessage
 Imports System.Web.UI
 Imports WELNONO.DAL_WELNONO
-Imports TTTranDB
 Imports System.Xml
 Imports System.Web
-Imports System.Web.Services
-Imports System.Web.Services.WebService
-Imports System.Web.Services.WebMethodAttribute
 Imports WELNONO.OM_NPA
 Imports System.Math
 Imports System.Data
 Imports System.Security.Cryptography
 Imports System.ComponentModel
 Imports System.Web.UI.Page
-Imports WELNONO.FITNESS_APP
 Imports WELNONOFRW.FRW
 
 
