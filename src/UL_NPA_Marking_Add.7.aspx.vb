@@ -609,17 +609,17 @@ Partial Public Class UL_NPA_Marking_Add
             Me.ViewState("ScrTaskName") = FnRtnColValue("evTaskName")
             ' An empty task list registers no script and runs no server task.
             If Me.ViewState("ScrTaskName") <> "" Then
-                Dim strVa As String
+                Dim strTaskScript As String
                 ' Each '|'-separated task becomes one client call. For example, "A|B" gives
                 ' "FnExecuteTasks('A');FnExecuteTasks('B');" inside a single script block.
-                strVa = "<SCRIPT language='javascript'>" & FnSplitTaskGrp(ViewState("ScrTaskName"), "FnExecuteTasks") & "</SCRIPT>"
+                strTaskScript = "<SCRIPT language='javascript'>" & FnSplitTaskGrp(ViewState("ScrTaskName"), "FnExecuteTasks") & "</SCRIPT>"
                 If IsFromPB = False Then
                     ' Separate keys let an ordinary call and a postback call each register a
                     ' script in the same request. A second registration under the same key is
                     ' ignored.
-                    Me.RegisterStartupScript("ExecuteTask", strVa)
+                    Me.RegisterStartupScript("ExecuteTask", strTaskScript)
                 Else
-                    Me.RegisterStartupScript("DefaultExecuteTask", strVa)
+                    Me.RegisterStartupScript("DefaultExecuteTask", strTaskScript)
                 End If
                 ' The same task list is then run on the server. This happens after the client
                 ' script has been registered and before the entity collection is stored.
