@@ -50,7 +50,7 @@ Partial Public Class UL_NPA_Marking_Add
     Private Sub btnHdnErrMsg_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHdnErrMsg.ServerClick
         Dim blnCancel As Boolean
         Dim strActionYN As String
-        Dim strChildOprtn As String
+        Dim strScrId As String
         Dim arrTempFrLoop As String()
 
         Try
@@ -73,9 +73,9 @@ Partial Public Class UL_NPA_Marking_Add
 
 
                 Me.ViewState("IsFromPostBack") = "False"
-                strChildOprtn = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-                Session(strChildOprtn & "EntColl") = Nothing
-                Session(strChildOprtn & "Dsflds") = Nothing
+                strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+                Session(strScrId & "EntColl") = Nothing
+                Session(strScrId & "Dsflds") = Nothing
                 Exit Sub
             Else
 
@@ -399,13 +399,13 @@ Partial Public Class UL_NPA_Marking_Add
 
     Private Sub AsgnEntColintoStorage()
         Try
-            Dim strPgId As String
+            Dim strScrId As String
 
-            strPgId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            If Session(strPgId & "EntColl") Is Nothing Then
-                Session.Add(strPgId & "EntColl", ColnEntVar)
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            If Session(strScrId & "EntColl") Is Nothing Then
+                Session.Add(strScrId & "EntColl", ColnEntVar)
             Else
-                Session(strPgId & "EntColl") = ColnEntVar
+                Session(strScrId & "EntColl") = ColnEntVar
             End If
         Catch
             Throw
@@ -413,13 +413,13 @@ Partial Public Class UL_NPA_Marking_Add
     End Sub
 
     Private Sub GetEntColFrmStorage()
-        Dim strPgId As String
+        Dim strScrId As String
 
         Try
 
-            strPgId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            If Not Session(strPgId & "EntColl") Is Nothing Then
-                ColnEntVar = Session(strPgId & "EntColl")
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            If Not Session(strScrId & "EntColl") Is Nothing Then
+                ColnEntVar = Session(strScrId & "EntColl")
             Else
                 procInitEntVar()
             End If
@@ -430,14 +430,14 @@ Partial Public Class UL_NPA_Marking_Add
 
     Private Sub AsgnDsfldsintoSession()
         Try
-            Dim strPgId As String
+            Dim strScrId As String
 
-            strPgId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            If Session(strPgId & "Dsflds") Is Nothing Then
-                Session.Add(strPgId & "Dsflds", dsFlds)
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            If Session(strScrId & "Dsflds") Is Nothing Then
+                Session.Add(strScrId & "Dsflds", dsFlds)
             Else
 
-                Session(strPgId & "Dsflds") = dsFlds
+                Session(strScrId & "Dsflds") = dsFlds
             End If
         Catch
             Throw
@@ -445,12 +445,12 @@ Partial Public Class UL_NPA_Marking_Add
     End Sub
 
     Private Sub GetDsfldsFrmSession()
-        Dim strPgId As String
+        Dim strScrId As String
 
         Try
-            strPgId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            If Not Session(strPgId & "Dsflds") Is Nothing Then
-                dsFlds = Session(strPgId & "Dsflds")
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            If Not Session(strScrId & "Dsflds") Is Nothing Then
+                dsFlds = Session(strScrId & "Dsflds")
             End If
         Catch
             Throw

@@ -137,14 +137,14 @@ Partial Public Class UL_NPA_Marking_Add
 
         'Purpose    : TO handle Qrystrval from child.
         Try
-            Dim StrTmpImgBtnVal As String
-            StrTmpImgBtnVal = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim StrScrId As String
+            StrScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             ' The child hand-back runs only when both session entries exist under the prefix taken
             ' from slot 2 of the hidden value.
-            If Not Session(StrTmpImgBtnVal & "PrntTlBarAXN") Is Nothing Then
-                If Not Session(StrTmpImgBtnVal & "CALLED") Is Nothing Then
-                    FnChangeColValues("evOprtnTag", Session(StrTmpImgBtnVal & "PrntTlBarAXN"), False)
-                    ProcRetKeyFldValFrmSes(Session(StrTmpImgBtnVal & "CALLED"))
+            If Not Session(StrScrId & "PrntTlBarAXN") Is Nothing Then
+                If Not Session(StrScrId & "CALLED") Is Nothing Then
+                    FnChangeColValues("evOprtnTag", Session(StrScrId & "PrntTlBarAXN"), False)
+                    ProcRetKeyFldValFrmSes(Session(StrScrId & "CALLED"))
                 End If
             End If
         Catch
