@@ -51,7 +51,7 @@ Partial Public Class UL_NPA_Marking_Add
         Dim blnCancel As Boolean
         Dim strActionYN As String
         Dim strScrId As String
-        Dim arrTempFrLoop As String()
+        Dim arrEventArguments As String()
 
         Try
 
@@ -81,15 +81,15 @@ Partial Public Class UL_NPA_Marking_Add
 
 
                 If Not IsNothing(Me.ViewState("IsFromEvent")) Then
-                    arrTempFrLoop = Me.ViewState("IsFromEvent").Split("#")
-                    Select Case arrTempFrLoop.Length
+                    arrEventArguments = Me.ViewState("IsFromEvent").Split("#")
+                    Select Case arrEventArguments.Length
                         Case 0
                             Me.ViewState("IsFromEvent") = "False"
                         Case 1
-                            Me.ViewState("IsFromEvent") = arrTempFrLoop(0)
+                            Me.ViewState("IsFromEvent") = arrEventArguments(0)
                         Case 2
-                            Me.ViewState("IsFromEvent") = arrTempFrLoop(0)
-                            SetFocus(arrTempFrLoop(1))
+                            Me.ViewState("IsFromEvent") = arrEventArguments(0)
+                            SetFocus(arrEventArguments(1))
                         Case Else
 
                     End Select
