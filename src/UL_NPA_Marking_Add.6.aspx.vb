@@ -159,7 +159,7 @@ Partial Public Class UL_NPA_Marking_Add
             Dim DsRows As DataRow
             Dim i As Integer
             Dim StrOMTaskGrps As String
-            Dim StrGrpId As String
+            Dim StrCtlId As String
             Dim StrEnable As String
             Dim StrReadOnly As String
             Dim StrVisible As String
@@ -175,17 +175,17 @@ Partial Public Class UL_NPA_Marking_Add
             For i = 0 To dsFlds.Tables("TBLOMTASK").Rows.Count - 1
                 DsRows = dsFlds.Tables("TBLOMTASK").Rows(i)
 
-                StrGrpId = ""
+                StrCtlId = ""
 
-                StrGrpId = Trim(FnChkDBNull(DsRows("CTLID"), "String"))
+                StrCtlId = Trim(FnChkDBNull(DsRows("CTLID"), "String"))
                 StrEnable = LCase(Trim(FnChkDBNull(DsRows("ENABLE"), "String")))
                 StrVisible = LCase(Trim(FnChkDBNull(DsRows("VISIBLE"), "String")))
                 StrReadOnly = LCase(Trim(FnChkDBNull(DsRows("READONLY"), "String")))
                 StrRowHide = LCase(Trim(FnChkDBNull(DsRows("ROWHIDE"), "String")))
                 StrClrCtl = LCase(Trim(FnChkDBNull(DsRows("CLEARCTL"), "String")))
                 StrFocusToCtrl = Trim(FnChkDBNull(DsRows("FOCUSTOCTRL"), "String"))
-                If StrGrpId <> "" Then
-                    StrOMTaskGrps = StrOMTaskGrps & "FnTaskGroupsProp('" & StrGrpId & "','" & StrEnable & "','" & StrVisible & "','" & StrReadOnly & "','" & StrRowHide & "','" & StrClrCtl & "')" & ControlChars.CrLf
+                If StrCtlId <> "" Then
+                    StrOMTaskGrps = StrOMTaskGrps & "FnTaskGroupsProp('" & StrCtlId & "','" & StrEnable & "','" & StrVisible & "','" & StrReadOnly & "','" & StrRowHide & "','" & StrClrCtl & "')" & ControlChars.CrLf
 
                     ' Only non-empty focus targets are stored, so the last one in the table wins.
                     ' A value stored on an earlier request stays in ViewState until it is
