@@ -90,7 +90,7 @@ Partial Public Class UL_NPA_Marking_Add
     Private Function FnGetIt()
         Try
             Dim StrGetVal As String = Request.Form("txtGetIt").ToUpper
-            Dim ColGetQryStr As New Collection
+            Dim ColGetQryStr As Collection
             ColGetQryStr = objUIFunctions.FnGetItCommon(StrGetVal, FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
             If IsNothing(ColGetQryStr) = True Then
                 SetFocus("txtGetIt")
@@ -308,7 +308,7 @@ Partial Public Class UL_NPA_Marking_Add
     End Function
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
         Try
-            Dim arrpath(4) As String
+            Dim arrpath() As String
             arrpath = Split(Value, "|")
             If arrpath.Length >= ForMenuOrScreenOrPathOrRights Then
                 Return (arrpath(ForMenuOrScreenOrPathOrRights - 1))
@@ -321,10 +321,8 @@ Partial Public Class UL_NPA_Marking_Add
     End Function
     Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
         Try
-            Dim ColResults(2) As String
             Dim UnqId As String = Session("UNQID")
-            ColResults = objUIFunctions.FnGetUnAuthorizedId(UnqId, ScrId, KeyFields)
-            Return ColResults
+            Return objUIFunctions.FnGetUnAuthorizedId(UnqId, ScrId, KeyFields)
         Catch
             Throw
         End Try
