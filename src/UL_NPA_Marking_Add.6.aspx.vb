@@ -175,8 +175,6 @@ Partial Public Class UL_NPA_Marking_Add
             For i = 0 To dsFlds.Tables("TBLOMTASK").Rows.Count - 1
                 DsRows = dsFlds.Tables("TBLOMTASK").Rows(i)
 
-                StrCtlId = ""
-
                 StrCtlId = Trim(FnChkDBNull(DsRows("CTLID"), "String"))
                 StrEnable = LCase(Trim(FnChkDBNull(DsRows("ENABLE"), "String")))
                 StrVisible = LCase(Trim(FnChkDBNull(DsRows("VISIBLE"), "String")))
@@ -300,7 +298,6 @@ Partial Public Class UL_NPA_Marking_Add
 
                 For i = 0 To StrArrSessVal.Length - 1
                     If StrArrSessVal(i) <> "" Then
-                        ReDim StrArrVal(2)
                         StrArrVal = FnSplit(StrArrSessVal(i), "|")
                         ' Each non-empty entry must contain a '|'. Without one, index 1 is out of
                         ' range and the error is rethrown to the caller.
@@ -318,9 +315,7 @@ Partial Public Class UL_NPA_Marking_Add
     Private Function FnSplit(ByVal Value As String, ByVal Splitter As String) As String()
 
         Try
-            Dim StrArrVal() As String
-            StrArrVal = Split(Value, Splitter)
-            Return StrArrVal
+            Return Split(Value, Splitter)
         Catch
             Throw
         End Try
@@ -505,7 +500,7 @@ Partial Public Class UL_NPA_Marking_Add
             ' day, such as "14:05:09.1234567".
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
 
-            Dim fnArrReturn(1) As String
+            Dim fnArrReturn() As String
 
             fnArrReturn = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
 
@@ -533,7 +528,7 @@ Partial Public Class UL_NPA_Marking_Add
 
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
 
-            Dim fnArrReturn(1) As String
+            Dim fnArrReturn() As String
 
             ' FnRetValues, FnGetUnauthorised, FnGetHistoryValues and FnGetDraftValues send the
             ' same fetch call. The request differs only by what the screen collections hold at the
@@ -564,7 +559,7 @@ Partial Public Class UL_NPA_Marking_Add
 
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
 
-            Dim fnArrReturn(1) As String
+            Dim fnArrReturn() As String
 
             fnArrReturn = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
 
@@ -589,7 +584,7 @@ Partial Public Class UL_NPA_Marking_Add
 
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
 
-            Dim fnArrReturn(1) As String
+            Dim fnArrReturn() As String
 
             fnArrReturn = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
 
@@ -614,7 +609,7 @@ Partial Public Class UL_NPA_Marking_Add
 
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
 
-            Dim fnArrReturn(1) As String
+            Dim fnArrReturn() As String
 
             fnArrReturn = objOMan.FnFetchFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
 
@@ -639,7 +634,7 @@ Partial Public Class UL_NPA_Marking_Add
 
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
 
-            Dim fnArrReturn(1) As String
+            Dim fnArrReturn() As String
 
             fnArrReturn = objOMan.FnDeleteFrmDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
 
