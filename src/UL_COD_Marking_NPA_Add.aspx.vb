@@ -303,8 +303,6 @@ Partial Public Class UL_NPA_Marking_Add
 
         Try
 
-            dsMnuDet = New DataSet
-
             dsMnuDet = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
 
             If dsMnuDet.Tables.Count > 0 AndAlso dsMnuDet.Tables(0).Rows.Count > 0 Then
@@ -354,8 +352,6 @@ Partial Public Class UL_NPA_Marking_Add
         Dim drTemp As DataRow
 
         Try
-
-            dsMnuDet = New DataSet
 
             dsMnuDet = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
 

@@ -560,7 +560,7 @@ Partial Public Class UL_NPA_Marking_Add
 
     Private Sub ProcChildMenu(ByVal StrToolTxt As String)
         Try
-            Dim ds As New DataSet
+            Dim ds As DataSet
             Dim ctr As Integer
             Dim i As Integer
             Dim rel As DataRelation
