@@ -548,7 +548,7 @@ Partial Public Class UL_NPA_Marking_Add
             Me.FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             ' Passes the control and event names with the values. Here the override flag goes
             ' as a Boolean.
-            Dim StrRtnVals() As String = objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName, CBool(blnAllowOverride))
+            Dim StrRtnVals() As String = objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName, blnAllowOverride)
             objXmlMsg.FuncGetXMLString(StrRtnVals(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnUIEventRtnFuncs = StrRtnVals(0)
             FnExecuteTask()
@@ -566,7 +566,7 @@ Partial Public Class UL_NPA_Marking_Add
             Me.FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString, False)
             ' Unlike the other business-layer calls, this one does not copy the controls into
             ' dsFlds first. The XML therefore carries the dataset as it already stands.
-            Dim StrRtnVals() As String = objOMan.FnInitPage(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CBool(blnAllowOverride))
+            Dim StrRtnVals() As String = objOMan.FnInitPage(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             objXmlMsg.FuncGetXMLString(StrRtnVals(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             FnPageInitFuncs = StrRtnVals(0)
             FnExecuteTask()
