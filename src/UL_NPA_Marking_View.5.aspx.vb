@@ -192,14 +192,14 @@ Partial Class UL_NPA_Marking_View
                                         ByVal MsgType As String) As Boolean
 
         Try
-            Dim XNFRW_Eintiy As Integer
+            Dim IntMsgCount As Integer
             Dim XDoc As System.Xml.XmlDocument
             Dim XNodeMain As System.Xml.XmlNode
             XDoc = New System.Xml.XmlDocument
             XDoc.LoadXml(StrXML) 'Remarks will come from FRW using GetErrorMessagedb function.
             XNodeMain = XDoc.SelectSingleNode("ERRMSG")
-            XNFRW_Eintiy = XNodeMain.SelectNodes(MsgType).Count
-            If XNFRW_Eintiy > 0 Then
+            IntMsgCount = XNodeMain.SelectNodes(MsgType).Count
+            If IntMsgCount > 0 Then
                 Return True
             End If
         Catch
