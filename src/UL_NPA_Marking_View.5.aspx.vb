@@ -17,13 +17,13 @@ Partial Class UL_NPA_Marking_View
     '----------------------------------------------------------------------------------
     Private Function FnGHUToolBarAction(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
         Try
-            Dim StrScrId As String
-            Dim StrKeyFields As String
-            Dim StrParentKeyFields As String
+            Dim StrPageID As String
+            Dim StrNavID As String
+            Dim StrModuleCatID As String
             Dim StrAccRights As String
-            StrScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            StrKeyFields = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            StrParentKeyFields = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            StrPageID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            StrNavID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            StrModuleCatID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             StrAccRights = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
 
             If ToolTxt.Value.Trim = "G" Then
@@ -31,15 +31,15 @@ Partial Class UL_NPA_Marking_View
                     objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetDraft")
                 End If
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(StrKeyFields & "CALLED", "G")
+                    Session.Add(StrNavID & "CALLED", "G")
                     FnChangeColValues("evOprtnTag", "G", False)
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
 
                     If IsChildPage Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrScrId & "&SCR=" & StrKeyFields & "&MPT=" & StrParentKeyFields & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrPageID & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrScrId & "&SCR=" & StrKeyFields & "&MPT=" & StrParentKeyFields & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrPageID & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "G", False)
@@ -52,15 +52,15 @@ Partial Class UL_NPA_Marking_View
                     objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "History")
                 End If
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(StrKeyFields & "CALLED", "H")
+                    Session.Add(StrNavID & "CALLED", "H")
                     FnChangeColValues("evOprtnTag", "H", False)
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
 
                     If IsChildPage Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrScrId & "&SCR=" & StrKeyFields & "&MPT=" & StrParentKeyFields & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrPageID & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrScrId & "&SCR=" & StrKeyFields & "&MPT=" & StrParentKeyFields & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrPageID & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "H", False)
@@ -74,15 +74,15 @@ Partial Class UL_NPA_Marking_View
                     objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetUnauthorised")
                 End If
                 If FnRtnColValue("evOprtnTag") = "V" Then
-                    Session.Add(StrKeyFields & "CALLED", "U")
+                    Session.Add(StrNavID & "CALLED", "U")
                     FnChangeColValues("evOprtnTag", "U", False)
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
 
                     If IsChildPage Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrScrId & "&SCR=" & StrKeyFields & "&MPT=" & StrParentKeyFields & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrPageID & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrScrId & "&SCR=" & StrKeyFields & "&MPT=" & StrParentKeyFields & "&SCRTYP=" & StrScrType, False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & StrAccRights & "&MID=" & StrPageID & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "U", False)
