@@ -128,19 +128,19 @@ Partial Public Class UL_NPA_Marking_View
     Private Function FnGetItAction()
         Try
 
-            Dim StrValueCode As String
+            Dim StrNavID As String
             ' Session keys carry the code at position 2 of the hidden query-string value as a
             ' prefix. Both PrntTlBarAXN and CALLED must be present under that prefix, or nothing
             ' is taken from the parent.
-            StrValueCode = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            StrNavID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
 
-            If Not Session.Item(StrValueCode & "PrntTlBarAXN") Is Nothing Then
-                If Not Session.Item(StrValueCode & "CALLED") Is Nothing Then
+            If Not Session.Item(StrNavID & "PrntTlBarAXN") Is Nothing Then
+                If Not Session.Item(StrNavID & "CALLED") Is Nothing Then
                     'Put the ToolBar Action in the Main XML Message in Server Side
-                    FnChangeColValues("evOprtnTag", Session.Item(StrValueCode & "PrntTlBarAXN"), False)
+                    FnChangeColValues("evOprtnTag", Session.Item(StrNavID & "PrntTlBarAXN"), False)
                     ' Runs after the operation tag is written, so the message already holds the
                     ' parent's action when this call applies the keys and runs the toolbar action.
-                    ProcRetKeyFldValFrmSes(Session.Item(StrValueCode & "CALLED"))
+                    ProcRetKeyFldValFrmSes(Session.Item(StrNavID & "CALLED"))
 
                 End If
             End If
