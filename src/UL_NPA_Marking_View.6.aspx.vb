@@ -63,20 +63,20 @@ Partial Public Class UL_NPA_Marking_View
     ''' <param name="StrType" ByVal="Values from Database formats"></param>
     '''******************************************************************************
     Function FnChkDBNull(ByVal strValue, ByVal StrType)
-        Dim strFPValue As String
+        Dim strTypeName As String
         Try
             ' A null String becomes an empty string and a null Int16, Int32, Int64 or Double
             ' becomes 0. Every result then loses its CR and LF characters and outer spaces and
             ' comes back as a string. So "  12\r\n " returns "12" and a null Double returns "0".
             ' The type name is trimmed and compared case-insensitively, so " int32" counts as
             ' Int32.
-            strFPValue = UCase(Trim(StrType))
+            strTypeName = UCase(Trim(StrType))
 
-            If strFPValue = UCase("String") Then
+            If strTypeName = UCase("String") Then
                 If IsDBNull(strValue) Then
                     strValue = ""
                 End If
-            ElseIf strFPValue = UCase("Int16") Or strFPValue = UCase("Int32") Or strFPValue = UCase("Int64") Or strFPValue = UCase("Double") Then
+            ElseIf strTypeName = UCase("Int16") Or strTypeName = UCase("Int32") Or strTypeName = UCase("Int64") Or strTypeName = UCase("Double") Then
                 If IsDBNull(strValue) Then
                     strValue = 0
                 End If
