@@ -651,11 +651,11 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
                 ' The script is registered under one of two keys, so a postback-driven run and a
                 ' normal run can both emit script in the same request. A second registration under
                 ' the same key in one request is ignored.
-                Dim strtstrgrp As String = "<SCRIPT language='javascript'>" & FnSplitTaskGrp(Me.ViewState("ScrTaskName"), "FnExecuteTasks") & "</SCRIPT>"
+                Dim strTaskScript As String = "<SCRIPT language='javascript'>" & FnSplitTaskGrp(Me.ViewState("ScrTaskName"), "FnExecuteTasks") & "</SCRIPT>"
                 If IsFromPB = False Then
-                    RegisterStartupScript("ExecuteTask", strtstrgrp)
+                    RegisterStartupScript("ExecuteTask", strTaskScript)
                 Else
-                    RegisterStartupScript("DefaultExecuteTask", strtstrgrp)
+                    RegisterStartupScript("DefaultExecuteTask", strTaskScript)
                 End If
                 ' Client calls are registered first. Each task then runs on the server in list
                 ' order, and AsgnEntColintoStorage runs only when at least one task name came
