@@ -229,7 +229,7 @@ Partial Class UL_NPA_Marking_View
 
         Try
             Dim StrScript As String
-            Dim Check As String
+            Dim StrOnClickEvent As String
             Dim StrDefEvent As String
             Dim strMsgBoxType As String
             Dim StrDefFocus As String
@@ -260,7 +260,7 @@ Partial Class UL_NPA_Marking_View
                         End If
                     Case "CN"
                         If blnHasChildPage Then
-                            Check = objTdll.FNReadResource("P039", strlang, "MSG")
+                            StrOnClickEvent = objTdll.FNReadResource("P039", strlang, "MSG")
                             strMsgBoxType = "yesno"
                             StrDefFocus = "yes"
                             StrDefEvent = "yes"
@@ -275,7 +275,7 @@ Partial Class UL_NPA_Marking_View
                 FnRetriveFromDs()
             Else
                 StrScript = "<SCRIPT language='javascript'>" _
-                            & "FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & HttpUtility.JavaScriptStringEncode(strMsgBoxType) & "', 'Alert',true,'" & HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & HttpUtility.JavaScriptStringEncode(StrDefEvent) & "','" & HttpUtility.JavaScriptStringEncode(Check) & "');"
+                            & "FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & HttpUtility.JavaScriptStringEncode(strMsgBoxType) & "', 'Alert',true,'" & HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & HttpUtility.JavaScriptStringEncode(StrDefEvent) & "','" & HttpUtility.JavaScriptStringEncode(StrOnClickEvent) & "');"
                 Dim StrTmpScrType As String
                 If AfterTbAction And FnIsMsgTypeExist(StrRtnErrMsg, UCase("Process")) Then
                     If ViewState("ScrType") <> Nothing Then
