@@ -552,7 +552,7 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
             ' Element 0 of the reply is the result returned to the caller. Element 1 is reply XML
             ' that is read back into dsFlds before any task runs, so tasks see the business
             ' layer's values rather than the form's.
-            strRtnArr = DirectCast(objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride), String())
+            strRtnArr = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             Call objXmlMsg.FuncGetXMLString(strRtnArr(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             strResult = strRtnArr(0)
             Call FnExecuteTask()
@@ -571,7 +571,7 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
             Call FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString(), False)
             Dim strResult As String
             Dim strRtnArr() As String
-            strRtnArr = DirectCast(objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride), String())
+            strRtnArr = objOMan.FnSetToDB(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             Call objXmlMsg.FuncGetXMLString(strRtnArr(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             strResult = strRtnArr(0)
             Call FnExecuteTask()
@@ -589,7 +589,7 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
             Dim strRtnArr() As String
             ' Same round trip as FnExecuteValues, but it also passes the control and event that
             ' raised it.
-            strRtnArr = DirectCast(objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName, blnAllowOverride), String())
+            strRtnArr = objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName, blnAllowOverride)
             Call objXmlMsg.FuncGetXMLString(strRtnArr(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             strResult = strRtnArr(0)
             Call FnExecuteTask()
@@ -605,7 +605,7 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
             Dim strRtnArr() As String
             ' Unlike the other send paths, this one does not call FnAssignToDataset, so the
             ' dataset goes out as it stands, without form values.
-            strRtnArr = DirectCast(objOMan.FnInitPage(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride), String())
+            strRtnArr = objOMan.FnInitPage(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             Call objXmlMsg.FuncGetXMLString(strRtnArr(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             strResult = strRtnArr(0)
             Call FnExecuteTask()
