@@ -419,13 +419,13 @@ Partial Public Class UL_NPA_Marking_View
                 Select Case inti
 
                     Case 3
-                        TXTBrID.Text = strKeyFields(3).ToString()
+                        TXTBrID.Text = strKeyFields(3)
                     Case 4
-                        TXTPrdID.Text = strKeyFields(4).ToString()
+                        TXTPrdID.Text = strKeyFields(4)
                     Case 5
-                        TXTAcctID.Text = strKeyFields(5).ToString()
+                        TXTAcctID.Text = strKeyFields(5)
                     Case 6
-                        TTDNPADt.Text = strKeyFields(6).ToString()
+                        TTDNPADt.Text = strKeyFields(6)
                 End Select
             Next
 

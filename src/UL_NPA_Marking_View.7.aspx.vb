@@ -27,18 +27,18 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
 
 
             With dsFlds.Tables("NPA_tAcctDetl").Rows(0)
-                .Item("DBrID") = DTXTBrID.Text.ToString()
-                .Item("BrID") = TXTBrID.Text.ToString()
-                .Item("DPrdID") = DTXTPrdID.Text.ToString()
-                .Item("PrdID") = TXTPrdID.Text.ToString()
-                .Item("DAcctID") = DTXTAcctID.Text.ToString()
-                .Item("AcctID") = TXTAcctID.Text.ToString()
-                .Item("NPADt") = TTDNPADt.Text.ToString()
-                .Item("NPAAmount") = VLBNPAAmount.Text.ToString()
-                .Item("RegularizeDt") = VLBRegularizeDt.Text.ToString()
+                .Item("DBrID") = DTXTBrID.Text
+                .Item("BrID") = TXTBrID.Text
+                .Item("DPrdID") = DTXTPrdID.Text
+                .Item("PrdID") = TXTPrdID.Text
+                .Item("DAcctID") = DTXTAcctID.Text
+                .Item("AcctID") = TXTAcctID.Text
+                .Item("NPADt") = TTDNPADt.Text
+                .Item("NPAAmount") = VLBNPAAmount.Text
+                .Item("RegularizeDt") = VLBRegularizeDt.Text
                 ' Remarks are stored encoded and decoded again when read back, so both sides must
                 ' use the same objEncoder.
-                .Item("Remarks") = objEncoder.Encode(MULRemarks.Text.ToString())
+                .Item("Remarks") = objEncoder.Encode(MULRemarks.Text)
             End With
 
 
@@ -50,9 +50,9 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
 
 
             With dsFlds.Tables("TBLCONTROL").Rows(0)
-                .Item("OprBrID") = HDNOprBrID.Value.ToString()
-                .Item("HDNOldDt") = HDNHDNOldDt.Value.ToString()
-                .Item("BusnsDt") = HDNBusnsDt.Value.ToString()
+                .Item("OprBrID") = HDNOprBrID.Value
+                .Item("HDNOldDt") = HDNHDNOldDt.Value
+                .Item("BusnsDt") = HDNBusnsDt.Value
                 ' Balances are written as numbers from NumericValue; every other field is written
                 ' as text.
                 .Item("Realbal") = TTCRealbal.NumericValue
@@ -68,7 +68,7 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
 
 
             With dsFlds.Tables("LON_tInstEnt").Rows(0)
-                .Item("AccStatus") = TXTAccStatus.Text.ToString()
+                .Item("AccStatus") = TXTAccStatus.Text
             End With
 
 
@@ -80,10 +80,10 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
 
 
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString()
-                .Item("URL") = HDN_URL.Value.ToString()
-                .Item("DynTlBrChange") = HdnDynTlBrChange.Value.ToString()
-                .Item("DisableAll") = HDNDisableAll.Value.ToString()
+                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value
+                .Item("URL") = HDN_URL.Value
+                .Item("DynTlBrChange") = HdnDynTlBrChange.Value
+                .Item("DisableAll") = HDNDisableAll.Value
             End With
 
 
