@@ -103,7 +103,6 @@ Partial Class UL_NPA_Marking_View
             Dim StrGetIt As String
             Dim clValues As Collection
             StrGetIt = Request.Form("txtGetIt").ToUpper
-            clValues = New Collection
             clValues = objUIFunctions.FnGetItCommon(StrGetIt, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
             If IsNothing(clValues) Then
                 SetFocus("txtGetIt")
@@ -352,7 +351,7 @@ Partial Class UL_NPA_Marking_View
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
 
         Try
-            Dim StrArr(4) As String
+            Dim StrArr() As String
             StrArr = Split(Value, "|")
             If StrArr.Length >= ForMenuOrScreenOrPathOrRights Then
                 Return StrArr(ForMenuOrScreenOrPathOrRights - 1)
@@ -366,12 +365,10 @@ Partial Class UL_NPA_Marking_View
     End Function
 
     Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
-        Dim StrArr(2) As String
         Try
             Dim StrUnqid As String
             StrUnqid = Session("UNQID")
-            StrArr = objUIFunctions.FnGetUnAuthorizedId(StrUnqid, ScrId, KeyFields)
-            Return StrArr
+            Return objUIFunctions.FnGetUnAuthorizedId(StrUnqid, ScrId, KeyFields)
         Catch
             Throw
 
