@@ -245,7 +245,7 @@ Partial Public Class UL_NPA_Marking_View
 
     Private Sub ProcBtnUp()
         Try
-            Dim dsBtnUp As DataSet = New DataSet
+            Dim dsBtnUp As DataSet
             Dim drBtnUp As DataRow
             Dim StrCompletePath As String
             Dim strMnuType As String
@@ -290,7 +290,7 @@ Partial Public Class UL_NPA_Marking_View
 
     Private Sub ProcBtnClose()
         Try
-            Dim dsBtnClose As DataSet = New DataSet
+            Dim dsBtnClose As DataSet
             Dim drBtnClose As DataRow
             Dim StrCompletePath As String
             Dim strMnuType As String

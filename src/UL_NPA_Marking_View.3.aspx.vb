@@ -762,7 +762,7 @@ Partial Public Class UL_NPA_Marking_View
     Private Sub ProcChildMenu(ByVal StrToolTxt As String)
         Try
 
-            Dim xds As New DataSet
+            Dim xds As DataSet
             Dim xtr As Integer
             Dim xtr1 As Integer
             Dim strmenuid As String
