@@ -172,7 +172,7 @@ Partial Public Class UL_NPA_Marking_View
             intCtr = dsFlds.Tables("TBLOMTASK").Rows.Count - 1
             For inti = 0 To intCtr
                 With dsFlds.Tables("TBLOMTASK").Rows.Item(inti)
-                    StrCTLID = "" : StrCTLID = Trim(FnChkDBNull(.Item("CTLID"), "String"))
+                    StrCTLID = Trim(FnChkDBNull(.Item("CTLID"), "String"))
                     StrEnable = LCase(Trim(FnChkDBNull(.Item("ENABLE"), "String")))
                     StrVisible = LCase(Trim(FnChkDBNull(.Item("VISIBLE"), "String")))
                     StrReadOnly = LCase(Trim(FnChkDBNull(.Item("READONLY"), "String")))
@@ -313,9 +313,6 @@ Partial Public Class UL_NPA_Marking_View
                 intCnt = strSessionValArr.Length - 1
                 For inti = 0 To intCnt
                     If strSessionValArr(inti) <> "" Then
-                        ReDim strArr(2)
-                        ' Split replaces the array, so its length comes from the entry and not
-                        ' from the ReDim above.
                         strArr = FnSplit(strSessionValArr(inti), "|")
                         If strArr(0) <> "" Then
                             Session(strArr(0)) = strArr(1)
@@ -348,8 +345,6 @@ Partial Public Class UL_NPA_Marking_View
 #Region " Control Specific Tasks "
     Private Function FnCtlSpecTasks(ByVal CtlID As String)
         Try
-            Dim StrCtrlID As String
-            StrCtrlID = CtlID
         Catch
             Throw
         End Try
@@ -512,7 +507,7 @@ Partial Public Class UL_NPA_Marking_View
 #Region "Overrriden Page Methods"
     Public Function FnSaveValues()
         Try
-            Dim arrResults(1) As String
+            Dim arrResults() As String
             Dim strValCurrMsg As String           'String to pass the values to Save
             Dim strNodes As String                'Variable to build the String for the Addresses
 
@@ -584,7 +579,7 @@ Partial Public Class UL_NPA_Marking_View
     End Function
     Public Function FnGetHistoryValues() As String
         Try
-            Dim arrResults(1) As String            'To execute Code At server level
+            Dim arrResults() As String            'To execute Code At server level
             Dim strValCurrMsg As String           'String to pass the values to Save
             Dim strNodes As String                'Variable to build the String for the Addresses
             Dim ScriptCall As String
@@ -606,7 +601,7 @@ Partial Public Class UL_NPA_Marking_View
     End Function
     Public Function FnGetDraftValues() As String
         Try
-            Dim arrResults(1) As String            'To execute Code At server level
+            Dim arrResults() As String            'To execute Code At server level
             Dim strValCurrMsg As String           'String to pass the values to Save
             Dim strNodes As String                'Variable to build the String for the Addresses
             Dim ScriptCall As String                      'Variable TO Build Script to Register authorisation message 
