@@ -627,9 +627,7 @@ Partial Public Class UL_NPA_Marking_View : Inherits System.Web.UI.Page
 
             For I = 0 To TaskLength
                 If FnName <> "" Then
-                    Dim strTmp As String
-                    strTmp = FnName & "('" & ArrStr(I) & "');"
-                    FnSplitTaskGrp += strTmp
+                    FnSplitTaskGrp += FnName & "('" & ArrStr(I) & "');"
                 Else
                     Call FnExeCuteServerTasks(ArrStr(I))
                 End If
