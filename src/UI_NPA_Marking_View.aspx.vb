@@ -418,19 +418,19 @@ Partial Public Class UL_NPA_Marking_View
     Private Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
         Dim strJScript As String
         Try
-            Dim strSelectedPageID As String
+            Dim strNavID As String
             ' PreRender runs after Page_Load has read this page's keyed session entries.
-            strSelectedPageID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strNavID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
 
             If Not IsPostBack Then
-                ' On first load, the parent toolbar action and the "CALLED" marker for this page
+                ' On first load, the parent toolbar action and the "CALLED" marker for this nav
                 ' ID are removed once used. This stops a later load of the same screen from seeing
                 ' them.
-                If Session(strSelectedPageID & "PrntTlBarAXN") IsNot Nothing Then
-                    Session.Remove(strSelectedPageID & "PrntTlBarAXN")
+                If Session(strNavID & "PrntTlBarAXN") IsNot Nothing Then
+                    Session.Remove(strNavID & "PrntTlBarAXN")
                 End If
-                If Session(strSelectedPageID & "CALLED") IsNot Nothing Then
-                    Session.Remove(strSelectedPageID & "CALLED")
+                If Session(strNavID & "CALLED") IsNot Nothing Then
+                    Session.Remove(strNavID & "CALLED")
                 End If
             End If
             ' The task runs here only if no earlier step in this request registered the
