@@ -20,9 +20,9 @@ Partial Public Class UL_NPA_Migration_Add
             ' is SCR, 3 is MPT and 4 is ACR. Keep these positions in step with whatever builds
             ' HdnPageQryStrVal.
             Dim StrMnuId As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            Dim StrMPNoOpDT As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            Dim StrMPagNo As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
-            Dim StrActId As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
+            Dim StrNavID As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim StrModuleCatID As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            Dim StrACR As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
             'CurrFrmAction not in process
             Select Case Action
                 ' Every branch below records the user and the date only (Now.Date, formatted with
@@ -39,19 +39,19 @@ Partial Public Class UL_NPA_Migration_Add
                     If FnRtnColValue("evOprtnTag") = "V" Then 'if f then validate check
                         ' Session.Add overwrites any earlier value under this key, so only the
                         ' latest pressed action is kept for each screen.
-                        Session.Add(StrMPNoOpDT & "CALLED", "F")
+                        Session.Add(StrNavID & "CALLED", "F")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
                             ' CHILD=YES is added only for child pages, so the reopened page keeps
                             ' that mode.
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
                             ' Passing False means the request is not ended here. Execution carries
                             ' on, and the storage calls after the Select run again before the
                             ' response is sent.
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else 'clear button type postback
                         ' Draft and Confirm are the only branches that pass True as the third
@@ -74,14 +74,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Delete")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then 'if f then validate check
-                        Session.Add(StrMPNoOpDT & "CALLED", "D")
+                        Session.Add(StrNavID & "CALLED", "D")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else 'clear button type postback
                         FnChangeColValues("evOprtnTag", Action)
@@ -93,14 +93,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Add")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "N")
+                        Session.Add(StrNavID & "CALLED", "N")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -112,14 +112,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Modify")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "M")
+                        Session.Add(StrNavID & "CALLED", "M")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -133,14 +133,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Cancel")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "Z")
+                        Session.Add(StrNavID & "CALLED", "Z")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         ' From view mode only a non-child page is reopened. A child page falls
                         ' through to ProcBtnUp below with the tag already set to "Z".
                         If (Not IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                             ' Exit Try skips the storage calls after the Select. They already ran
                             ' just above, so skipping them avoids a second pass.
                             Exit Try
@@ -163,14 +163,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Confirm")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "C")
+                        Session.Add(StrNavID & "CALLED", "C")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else 'clear button type postback
                         FnChangeColValues("evOprtnTag", Action, True)
@@ -182,14 +182,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Approval")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "A")
+                        Session.Add(StrNavID & "CALLED", "A")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -201,14 +201,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Reject")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "R")
+                        Session.Add(StrNavID & "CALLED", "R")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -220,14 +220,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Clear")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "L")
+                        Session.Add(StrNavID & "CALLED", "L")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else 'clear button type postback
                         ' Clear outside view mode leaves evOprtnTag unchanged, so the screen keeps
@@ -251,14 +251,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "History")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "H")
+                        Session.Add(StrNavID & "CALLED", "H")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -272,14 +272,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "GetDraft")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "G")
+                        Session.Add(StrNavID & "CALLED", "G")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -291,14 +291,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "GetUnauthorised")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "U")
+                        Session.Add(StrNavID & "CALLED", "U")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         FnChangeColValues("evOprtnTag", Action)
@@ -310,14 +310,14 @@ Partial Public Class UL_NPA_Migration_Add
                         objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(DateAndTime.Now.Date, Global_asax.DateFormat), "Execute")
                     End If
                     If FnRtnColValue("evOprtnTag") = "V" Then
-                        Session.Add(StrMPNoOpDT & "CALLED", "E")
+                        Session.Add(StrNavID & "CALLED", "E")
                         FnChangeColValues("evOprtnTag", Action)
                         AsgnEntColintoStorage()
                         AsgnDsfldsintoSession()
                         If (IsChildPage) Then
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
                         Else
-                            Response.Redirect(StrAddPageName & "?ACR=" & StrActId & "&MID=" & StrMnuId & "&SCR=" & StrMPNoOpDT & "&MPT=" & StrMPagNo & "&SCRTYP=" & StrScrType, False)
+                            Response.Redirect(StrAddPageName & "?ACR=" & StrACR & "&MID=" & StrMnuId & "&SCR=" & StrNavID & "&MPT=" & StrModuleCatID & "&SCRTYP=" & StrScrType, False)
                         End If
                     Else
                         ' As with Print, the tag is "E" only during ProcExecuteAction and is then
