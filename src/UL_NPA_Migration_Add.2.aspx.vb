@@ -237,8 +237,8 @@ Partial Public Class UL_NPA_Migration_Add
     Private Sub Page_PreRender(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
         Try
             Dim StrScript As String
-            Dim StrScrTyp As String
-            StrScrTyp = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim StrScrId As String
+            StrScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
 
             'If this is the very first glance of the page then this is
             'not a child it is parent, so the variables inly at signout
@@ -246,11 +246,11 @@ Partial Public Class UL_NPA_Migration_Add
             If IsPostBack = False Then
                 ' On the first render, any parent toolbar action and CALLED entries left from an
                 ' earlier visit of this screen are cleared.
-                If Not Session(StrScrTyp & "PrntTlBarAXN") Is Nothing Then
-                    Session.Remove(StrScrTyp & "PrntTlBarAXN")
+                If Not Session(StrScrId & "PrntTlBarAXN") Is Nothing Then
+                    Session.Remove(StrScrId & "PrntTlBarAXN")
                 End If
-                If Not Session(StrScrTyp & "CALLED") Is Nothing Then
-                    Session.Remove(StrScrTyp & "CALLED")
+                If Not Session(StrScrId & "CALLED") Is Nothing Then
+                    Session.Remove(StrScrId & "CALLED")
                 End If
             End If
             ' The task is run here only when no ExecuteTask script was registered earlier in this
@@ -417,7 +417,7 @@ Partial Public Class UL_NPA_Migration_Add
     Private Sub btnHdnErrMsg_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHdnErrMsg.ServerClick
         Try
             Dim ProcessAfterError As Boolean
-            Dim strProcess As String
+            Dim strScrId As String
             Dim ErrorAction As String
             ProcessAfterError = False
             ErrorAction = HdnErrMsgvalue.Value
@@ -436,25 +436,25 @@ Partial Public Class UL_NPA_Migration_Add
                     Session("BtnTriggered") = "BtnUp"
                 End If
                 ViewState("IsFromPostBack") = "False"
-                strProcess = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-                Session(strProcess & "EntColl") = Nothing
-                Session(strProcess & "Dsflds") = Nothing
+                strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+                Session(strScrId & "EntColl") = Nothing
+                Session(strScrId & "Dsflds") = Nothing
                 Exit Sub
             ElseIf Not IsNothing(ViewState("IsFromEvent")) Then
-                Dim StrErrorample() As String
+                Dim StrEvents() As String
                 ' "True#btnHidden" splits into two parts, so the flag becomes "True" and focus
                 ' goes to btnHidden. A value without "#" gives one part and is kept as it is.
                 ' Because the flag now reads "True", the restore below is skipped and the flag is
                 ' reset to "False".
-                StrErrorample = (ViewState("IsFromEvent")).Split("#")
-                Select Case StrErrorample.Length
+                StrEvents = (ViewState("IsFromEvent")).Split("#")
+                Select Case StrEvents.Length
                     Case 0
                         ViewState("IsFromEvent") = "False"
                     Case 1
-                        ViewState("IsFromEvent") = StrErrorample(0)
+                        ViewState("IsFromEvent") = StrEvents(0)
                     Case 2
-                        ViewState("IsFromEvent") = StrErrorample(0)
-                        SetFocus(StrErrorample(1))
+                        ViewState("IsFromEvent") = StrEvents(0)
+                        SetFocus(StrEvents(1))
                     Case Else
                 End Select
             End If
