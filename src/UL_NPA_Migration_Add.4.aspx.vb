@@ -205,11 +205,11 @@ Partial Public Class UL_NPA_Migration_Add
         Try
             Dim StrMenuId As String
             Dim StrScrId As String
-            Dim StrScrName As String
+            Dim StrMPT As String
             Dim rtrnval As Object
             StrMenuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             StrScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            StrScrName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            StrMPT = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             Dim strSecurityKey As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
 
             rtrnval = FnRetValues()
@@ -228,9 +228,9 @@ Partial Public Class UL_NPA_Migration_Add
             ViewState("DoLdCMenu") = "Y"
 
             If IsChildPage Then 'only for child pages send CHILD
-                Response.Redirect(StrOpenPageName & "?ACR=" & strSecurityKey & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrScrName & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                Response.Redirect(StrOpenPageName & "?ACR=" & strSecurityKey & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
             Else
-                Response.Redirect(StrOpenPageName & "?ACR=" & strSecurityKey & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrScrName & "&SCRTYP=" & StrScrType, False)
+                Response.Redirect(StrOpenPageName & "?ACR=" & strSecurityKey & "&MID=" & StrMenuId & "&SCR=" & StrScrId & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType, False)
             End If
 
         Catch ex As Exception
@@ -283,9 +283,9 @@ Partial Public Class UL_NPA_Migration_Add
     End Sub
     Private Sub SetFocus(ByVal ctrl As String)
         Try
-            Dim strOpenWindow As String
-            strOpenWindow = "<SCRIPT language='javascript'>if (document.getElementById('" & ctrl & "').disabled == false){document.getElementById('" & ctrl & "').focus()};</SCRIPT>"
-            RegisterStartupScript("focus", strOpenWindow)
+            Dim strFocusScript As String
+            strFocusScript = "<SCRIPT language='javascript'>if (document.getElementById('" & ctrl & "').disabled == false){document.getElementById('" & ctrl & "').focus()};</SCRIPT>"
+            RegisterStartupScript("focus", strFocusScript)
         Catch ex As Exception
             Throw
         End Try
