@@ -114,8 +114,8 @@ Partial Public Class UL_NPA_Migration_Add
                 Session("BtnTriggered") = "btnGetIt"
 
                 If CurrColV("HasValues") = -1 Then
-                    Dim HdnTmpStruVal As String
-                    HdnTmpStruVal = HdnPageQryStrVal.Value
+                    Dim HdnPrvPgQryStrVal As String
+                    HdnPrvPgQryStrVal = HdnPageQryStrVal.Value
                     HdnPageQryStrVal.Value = CurrColV("MnuId") + "|"
                     HdnPageQryStrVal.Value += CurrColV("ScreenId") + "|"
                     HdnPageQryStrVal.Value += CurrColV("MenuPath") + "|"
@@ -142,7 +142,7 @@ Partial Public Class UL_NPA_Migration_Add
                         Response.Redirect(CurrColV("PageType"), False)
                     End If
 
-                    HdnPageQryStrVal.Value = HdnTmpStruVal
+                    HdnPageQryStrVal.Value = HdnPrvPgQryStrVal
 
                 End If
             End If
@@ -230,7 +230,7 @@ Partial Public Class UL_NPA_Migration_Add
 
     Private Function FnShowMsgPage(ByVal Action As String, Optional ByVal AfterTbAction As Boolean = False)
         Try
-            Dim StrChkMeth As String
+            Dim StrScript As String
             Dim StrMsgBoxCaption As String
             Dim XDoc As XmlDocument
             Dim FirstMsg As XmlNode
@@ -280,7 +280,7 @@ Partial Public Class UL_NPA_Migration_Add
             If Action = "E" And FnGetTagValue(StrRtnErrMsg, "MSGVALUE") = "" Then
                 FnRetriveFromDs()
             Else
-                StrChkMeth = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & HttpUtility.JavaScriptStringEncode(StrBtnType) & "', 'Alert',true,'" & HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & HttpUtility.JavaScriptStringEncode(StrDefEvent) & "','" & HttpUtility.JavaScriptStringEncode(StrMsgBoxCaption) & "');"
+                StrScript = "<SCRIPT language='javascript'>FnDispMsg('" & HttpUtility.JavaScriptStringEncode(StrRtnErrMsg) & "','','','" & HttpUtility.JavaScriptStringEncode(StrBtnType) & "', 'Alert',true,'" & HttpUtility.JavaScriptStringEncode(StrDefFocus) & "','" & HttpUtility.JavaScriptStringEncode(StrDefEvent) & "','" & HttpUtility.JavaScriptStringEncode(StrMsgBoxCaption) & "');"
                 If AfterTbAction = True And FnIsMsgTypeExist(StrRtnErrMsg, UCase("Process")) Then
                     If Me.ViewState.Item("ScrType") <> Nothing Then
                         ScrType = Me.ViewState.Item("ScrType")
@@ -293,7 +293,7 @@ Partial Public Class UL_NPA_Migration_Add
                     End If
 
                     HdnScrType.Value = Trim(ScrType)
-                    StrChkMeth = StrChkMeth + "FnAfterTBaction('" & Trim(ScrType) & "');"
+                    StrScript = StrScript + "FnAfterTBaction('" & Trim(ScrType) & "');"
 
                 ElseIf FnIsMsgTypeExist(StrRtnErrMsg, UCase("Validations")) Then
                     ToolTxt.Value = Me.ViewState.Item("PreTBAction")
@@ -307,10 +307,10 @@ Partial Public Class UL_NPA_Migration_Add
                         End If
                     End If
                     HdnScrType.Value = Trim(ScrType)
-                    StrChkMeth = StrChkMeth + "objTB.Build('" & Trim(ScrType) & "');objTB.fnChangeTBBtn('" & Trim(ScrType) & "');"
+                    StrScript = StrScript + "objTB.Build('" & Trim(ScrType) & "');objTB.fnChangeTBBtn('" & Trim(ScrType) & "');"
                 End If
-                StrChkMeth = StrChkMeth + "</SCRIPT>"
-                RegisterStartupScript("ErrorMsg", StrChkMeth)
+                StrScript = StrScript + "</SCRIPT>"
+                RegisterStartupScript("ErrorMsg", StrScript)
                 Me.ViewState.Item("StrRtnErrMsg") = StrRtnErrMsg
             End If
         Catch
