@@ -249,8 +249,8 @@ Partial Public Class UL_NPA_Migration_Add
             End If
             FnRetriveFromDs()
             HdnDynTlBrChange.Value = ToolTxt.Value & "#" & HdnDynTlBrChange.Value
-            ViewState("ClrKeyFlds") = CType(True, Object)
-            ViewState("ClrNonKeyFlds") = CType(True, Object)
+            ViewState("ClrKeyFlds") = True
+            ViewState("ClrNonKeyFlds") = True
             HdnErrMsgTxt.Value = "-1"
             FnShowMsgPage("F", True)
         Catch
@@ -267,8 +267,8 @@ Partial Public Class UL_NPA_Migration_Add
             End If
             FnRetriveFromDs()
             HdnDynTlBrChange.Value = ToolTxt.Value & "#" & HdnDynTlBrChange.Value
-            ViewState("ClrKeyFlds") = CType(False, Object)
-            ViewState("ClrNonKeyFlds") = CType(False, Object)
+            ViewState("ClrKeyFlds") = False
+            ViewState("ClrNonKeyFlds") = False
             FnShowNonKeyFlds(False, True)
             FnEnableBtnCtls(True)
             SetFocus("txtGetIt")
@@ -286,8 +286,8 @@ Partial Public Class UL_NPA_Migration_Add
             End If
             FnRetriveFromDs()
             HdnDynTlBrChange.Value = ToolTxt.Value & "#" & HdnDynTlBrChange.Value
-            ViewState("ClrKeyFlds") = CType(False, Object)
-            ViewState("ClrNonKeyFlds") = CType(False, Object)
+            ViewState("ClrKeyFlds") = False
+            ViewState("ClrNonKeyFlds") = False
             FnShowNonKeyFlds(True, True)
             FnEnableBtnCtls(True)
         Catch
@@ -304,8 +304,8 @@ Partial Public Class UL_NPA_Migration_Add
             End If
             FnRetriveFromDs()
             HdnDynTlBrChange.Value = ToolTxt.Value & "#" & HdnDynTlBrChange.Value
-            ViewState("ClrKeyFlds") = CType(False, Object)
-            ViewState("ClrNonKeyFlds") = CType(False, Object)
+            ViewState("ClrKeyFlds") = False
+            ViewState("ClrNonKeyFlds") = False
             FnShowNonKeyFlds(False, False)
             FnEnableKeyCtls(False)
             FnEnableSubKeyCtls(False)
@@ -325,8 +325,8 @@ Partial Public Class UL_NPA_Migration_Add
             End If
             FnRetriveFromDs()
             HdnDynTlBrChange.Value = ToolTxt.Value & "#" & HdnDynTlBrChange.Value
-            ViewState("ClrKeyFlds") = CType(True, Object)
-            ViewState("ClrNonKeyFlds") = CType(True, Object)
+            ViewState("ClrKeyFlds") = True
+            ViewState("ClrNonKeyFlds") = True
             HdnErrMsgTxt.Value = "-1"
             FnShowMsgPage("AP", True)
         Catch
@@ -343,8 +343,8 @@ Partial Public Class UL_NPA_Migration_Add
             End If
             FnRetriveFromDs()
             HdnDynTlBrChange.Value = ToolTxt.Value & "#" & HdnDynTlBrChange.Value
-            ViewState("ClrKeyFlds") = CType(True, Object)
-            ViewState("ClrNonKeyFlds") = CType(True, Object)
+            ViewState("ClrKeyFlds") = True
+            ViewState("ClrNonKeyFlds") = True
             HdnErrMsgTxt.Value = "-1"
             FnShowMsgPage("R", True)
         Catch
@@ -361,8 +361,8 @@ Partial Public Class UL_NPA_Migration_Add
             End If
             FnRetriveFromDs()
             HdnDynTlBrChange.Value = ToolTxt.Value & "#" & HdnDynTlBrChange.Value
-            ViewState("ClrKeyFlds") = CType(True, Object)
-            ViewState("ClrNonKeyFlds") = CType(True, Object)
+            ViewState("ClrKeyFlds") = True
+            ViewState("ClrNonKeyFlds") = True
             HdnErrMsgTxt.Value = "-1"
             FnShowMsgPage("CN", True)
         Catch
