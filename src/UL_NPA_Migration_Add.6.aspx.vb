@@ -285,13 +285,13 @@ Partial Public Class UL_NPA_Migration_Add
                 Select Case ConstCount
 
                     Case 3
-                        CType(TXTBrID, System.Web.UI.WebControls.TextBox).Text = arrKeyValues(3).ToString()
+                        TXTBrID.Text = arrKeyValues(3)
 
                     Case 4
-                        TTDFromDt.Text = arrKeyValues(4).ToString()
+                        TTDFromDt.Text = arrKeyValues(4)
 
                     Case 5
-                        TTDToDt.Text = arrKeyValues(5).ToString()
+                        TTDToDt.Text = arrKeyValues(5)
 
                 End Select
 
@@ -532,14 +532,14 @@ Partial Public Class UL_NPA_Migration_Add
             End If
 
             With dsFlds.Tables("TBLCONTROL").Rows(0)
-                .Item("DBrID") = DTXTBrID.Text.ToString()
-                .Item("BrID") = CType(TXTBrID, System.Web.UI.WebControls.TextBox).Text.ToString()
-                .Item("DFromDt") = DTTDFromDt.Text.ToString()
-                .Item("FromDt") = TTDFromDt.Text.ToString()
-                .Item("DToDt") = DTTDToDt.Text.ToString()
-                .Item("ToDt") = TTDToDt.Text.ToString()
-                .Item("OprBrID") = HDNOprBrID.Value.ToString()
-                .Item("BusnsDt") = HDNBusnsDt.Value.ToString()
+                .Item("DBrID") = DTXTBrID.Text
+                .Item("BrID") = TXTBrID.Text
+                .Item("DFromDt") = DTTDFromDt.Text
+                .Item("FromDt") = TTDFromDt.Text
+                .Item("DToDt") = DTTDToDt.Text
+                .Item("ToDt") = TTDToDt.Text
+                .Item("OprBrID") = HDNOprBrID.Value
+                .Item("BusnsDt") = HDNBusnsDt.Value
             End With
 
 
@@ -548,10 +548,10 @@ Partial Public Class UL_NPA_Migration_Add
                 dsFlds.Tables("TBLCONTROLDEF").Rows.Add(drFlds)
             End If
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString()
-                .Item("URL") = HDN_URL.Value.ToString()
-                .Item("DynTlBrChange") = HdnDynTlBrChange.Value.ToString()
-                .Item("DisableAll") = HDNDisableAll.Value.ToString()
+                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value
+                .Item("URL") = HDN_URL.Value
+                .Item("DynTlBrChange") = HdnDynTlBrChange.Value
+                .Item("DisableAll") = HDNDisableAll.Value
             End With
 
             If dsFlds.Tables("TBLOMTASK").Rows.Count <= 0 Then
