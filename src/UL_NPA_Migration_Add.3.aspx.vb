@@ -94,7 +94,7 @@ Partial Public Class UL_NPA_Migration_Add
     End Sub
     Private Sub ProcBtnUp()
         Try
-            Dim dsUpMenu As New DataSet()
+            Dim dsUpMenu As DataSet
             dsUpMenu = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString(), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), CStr(Session("evUsrId")), CStr(Session("evJobRole")))
             If dsUpMenu.Tables.Count > 0 AndAlso dsUpMenu.Tables(0).Rows.Count > 0 Then
                 With dsUpMenu.Tables(0).Rows(0)
@@ -128,7 +128,7 @@ Partial Public Class UL_NPA_Migration_Add
     End Sub
     Private Sub ProcBtnClose()
         Try
-            Dim dsUpMenu As New DataSet()
+            Dim dsUpMenu As DataSet
             dsUpMenu = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString(), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), CStr(Session("evUsrId")), CStr(Session("evJobRole")))
 
             If dsUpMenu.Tables.Count > 0 AndAlso dsUpMenu.Tables(0).Rows.Count > 0 Then

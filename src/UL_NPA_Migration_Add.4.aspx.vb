@@ -355,7 +355,7 @@ Partial Public Class UL_NPA_Migration_Add
     End Sub
 
     Private Sub ProcChildMenu(ByVal StrToolTxt As String)
-        Dim dss As New DataSet
+        Dim dss As DataSet
         Dim dtrr As DataRelation
         Dim idx As Integer
         Dim Tblname As String
