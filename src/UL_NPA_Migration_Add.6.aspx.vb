@@ -107,7 +107,6 @@ Partial Public Class UL_NPA_Migration_Add
             For TabDataCount = 0 To RowCount
                 drFlds = dsFlds.Tables("TBLOMTASK").Rows(TabDataCount)
                 'Initialize variables
-                CtlID = ""
                 CtlID = Trim(FnChkDBNull(drFlds("CTLID"), "String"))
 
                 Enable = LCase(Trim(FnChkDBNull(drFlds("ENABLE"), "String")))
@@ -201,7 +200,7 @@ Partial Public Class UL_NPA_Migration_Add
 
                     If arrKeyValues(ConstCount) <> "" Then
 
-                        Dim arrKeyVal(2) As String
+                        Dim arrKeyVal() As String
                         arrKeyVal = FnSplit(arrKeyValues(ConstCount), "|")
 
                         If arrKeyVal(0) <> "" Then
@@ -219,11 +218,9 @@ Partial Public Class UL_NPA_Migration_Add
     End Function
     Private Function FnSplit(ByVal Value As String, ByVal Splitter As String) As String()
         Try
-            Dim arrValue() As String
 
 
-            arrValue = Split(Value, Splitter)
-            FnSplit = arrValue
+            FnSplit = Split(Value, Splitter)
         Catch
             Throw
         End Try
@@ -232,8 +229,6 @@ Partial Public Class UL_NPA_Migration_Add
 
     Private Function FnCtlSpecTasks(ByVal CtlID As String)
         Try
-            Dim temp As String
-            temp = CtlID
         Catch
             Throw
         End Try
