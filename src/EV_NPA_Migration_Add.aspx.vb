@@ -105,7 +105,6 @@ Partial Public Class UL_NPA_Migration_Add
             StrTxtGetit = Request.Form("txtGetIt").ToUpper
 
             Dim CurrColV As Collection
-            CurrColV = New Collection
             CurrColV = objUIFunctions.FnGetItCommon(StrTxtGetit, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
 
             If IsNothing(CurrColV) Then
@@ -350,7 +349,7 @@ Partial Public Class UL_NPA_Migration_Add
 
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
         Try
-            Dim StrTmpArr(4) As String
+            Dim StrTmpArr() As String
             StrTmpArr = Split(Value, "|")
             If StrTmpArr.Length >= ForMenuOrScreenOrPathOrRights Then
                 Return StrTmpArr(ForMenuOrScreenOrPathOrRights - 1)
@@ -363,11 +362,9 @@ Partial Public Class UL_NPA_Migration_Add
 
     Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
         Try
-            Dim strarr(2) As String
             Dim UnqId As String
             UnqId = Session("UNQID")
-            strarr = objUIFunctions.FnGetUnAuthorizedId(UnqId, ScrId, KeyFields)
-            Return strarr
+            Return objUIFunctions.FnGetUnAuthorizedId(UnqId, ScrId, KeyFields)
         Catch
             Throw
         End Try
