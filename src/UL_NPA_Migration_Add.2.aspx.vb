@@ -187,7 +187,6 @@ Partial Public Class UL_NPA_Migration_Add
                         RetVal = FnPageInitFuncs()
                         'Check for the return value if -1 as success
                         If RetVal <> "-1" Then
-                            'Part of error work
                             ViewState("IsFromPostBack") = "True"
                             ' IsFromPostBack is set so that acknowledging this message takes the
                             ' up path in the error handler.
