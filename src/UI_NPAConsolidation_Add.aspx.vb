@@ -257,17 +257,17 @@ Partial Public Class UL_NPAConsolidation_Add
 
     Private Sub Page_PreRender(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.PreRender
         Try
-            Dim StrPTWIDpRnt As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim StrScrId As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             Dim ScriptOnProcessEnd As String
             ' The parent handoff keys were already used by Page_Load. They are removed on the
             ' first load so that a refresh does not replay the parent's action.
             If Not IsPostBack Then
-                If Not (Session(StrPTWIDpRnt & "PrntTlBarAXN") Is Nothing) Then
-                    Session.Remove(StrPTWIDpRnt & "PrntTlBarAXN")
+                If Not (Session(StrScrId & "PrntTlBarAXN") Is Nothing) Then
+                    Session.Remove(StrScrId & "PrntTlBarAXN")
                 End If
 
-                If Not (Session(StrPTWIDpRnt & "CALLED") Is Nothing) Then
-                    Session.Remove(StrPTWIDpRnt & "CALLED")
+                If Not (Session(StrScrId & "CALLED") Is Nothing) Then
+                    Session.Remove(StrScrId & "CALLED")
 
                 End If
             End If
