@@ -29,7 +29,7 @@ Partial Public Class UL_NPAConsolidation_Add
     Private Function FnGHUToolBarAction(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
 
         Try
-            Dim StrSId As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            Dim StrMid As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             Dim StrScr = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             Dim StrMPT As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             Dim StrACR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
@@ -44,9 +44,9 @@ Partial Public Class UL_NPAConsolidation_Add
                     AsgnDsfldsintoSession()
 
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrMid) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrMid) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                     End If
                 Else
 
@@ -65,9 +65,9 @@ Partial Public Class UL_NPAConsolidation_Add
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrMid) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrMid) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "H")
@@ -87,9 +87,9 @@ Partial Public Class UL_NPAConsolidation_Add
                     AsgnEntColintoStorage()
                     AsgnDsfldsintoSession()
                     If IsChildPage = True Then
-                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrMid) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType) + "&CHILD=YES", False)
                     Else
-                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrSId) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
+                        Response.Redirect(StrAddPageName & "?ACR=" & HttpUtility.UrlEncode(StrACR) & "&MID=" & HttpUtility.UrlEncode(StrMid) & "&SCR=" & HttpUtility.UrlEncode(StrScr) + "&MPT=" & HttpUtility.UrlEncode(StrMPT) & "&SCRTYP=" & HttpUtility.UrlEncode(StrScrType), False)
                     End If
 
                 Else
