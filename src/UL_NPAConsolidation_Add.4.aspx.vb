@@ -20,11 +20,11 @@ Partial Public Class UL_NPAConsolidation_Add
     ''' </summary>
     Private Function FnToolbarActions(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
         Try
-            Dim blnFrmReStObjToVw As Boolean = False
+            Dim blnIsActionFrmPreviousTBAction As Boolean = False
 
 
-            blnFrmReStObjToVw = False
-            If blnFrmShowMsg = False And Right(FnRtnColValue("evOprtnTag"), 1) = Action Then blnFrmReStObjToVw = True
+            blnIsActionFrmPreviousTBAction = False
+            If blnFrmShowMsg = False And Right(FnRtnColValue("evOprtnTag"), 1) = Action Then blnIsActionFrmPreviousTBAction = True
             ' Only the last character of the tag is kept. Print and execute restore the tag from
             ' this value, so a longer tag comes back as its final letter only.
             ViewState("PreTBAction") = Right(FnRtnColValue("evOprtnTag"), 1)
