@@ -122,14 +122,14 @@ Partial Public Class UL_NPAConsolidation_Add
 
     Private Sub ProcMainPgOpenAction()
         Try
-            Dim StrAction As String
-            Dim strMnuId, StrMnuPos, StrMnuScr As String
-            ' Hidden value segments 1 to 4 hold the menu id, screen, menu position and action,
+            Dim StrACR As String
+            Dim strMnuId, StrMPT, StrMnuScr As String
+            ' Hidden value segments 1 to 4 hold the menu id, screen, menu path and access rights,
             ' which are passed on in the query string.
             strMnuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             StrMnuScr = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
-            StrMnuPos = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
-            StrAction = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
+            StrMPT = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+            StrACR = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
             Dim validate
             validate = FnRetValues()
             If validate <> "-1" Then
@@ -145,9 +145,9 @@ Partial Public Class UL_NPAConsolidation_Add
             If IsChildPage = True Then
                 ' Passing False to Redirect does not end the response, so the rest of this
                 ' request still runs.
-                Response.Redirect(StrOpenPageName & "?ACR=" & StrAction & "&MID=" & strMnuId & "&SCR=" & StrMnuScr & "&MPT=" & StrMnuPos & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
+                Response.Redirect(StrOpenPageName & "?ACR=" & StrACR & "&MID=" & strMnuId & "&SCR=" & StrMnuScr & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType & "&CHILD=YES", False)
             Else
-                Response.Redirect(StrOpenPageName & "?ACR=" & StrAction & "&MID=" & strMnuId & "&SCR=" & StrMnuScr & "&MPT=" & StrMnuPos & "&SCRTYP=" & StrScrType, False)
+                Response.Redirect(StrOpenPageName & "?ACR=" & StrACR & "&MID=" & strMnuId & "&SCR=" & StrMnuScr & "&MPT=" & StrMPT & "&SCRTYP=" & StrScrType, False)
             End If
         Catch
             Throw
