@@ -254,9 +254,9 @@ Partial Public Class UL_NPAConsolidation_Add
             Dim xmlParentNode As XmlNode
             Dim strCtlName As String
             Dim strXPath As String
-            Dim strPNme As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            Dim strCtlPrefix As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             For iCount = 0 To DView.Count - 1
-                strCtlName = Mid(DView.Item(iCount).Item("Name"), strPNme.Length + 2)
+                strCtlName = Mid(DView.Item(iCount).Item("Name"), strCtlPrefix.Length + 2)
                 strXPath = "DETAIL/Table[PageCtlName='" & strCtlName & "']/PageCtlName"
                 xmlParentNode = xmlDoc.SelectSingleNode(strXPath)
                 ' A control with no PageCtlName entry keeps its existing caption.
