@@ -142,7 +142,7 @@ Partial Class UL_NPAConsolidation_Add
 
             Dim i, iMax As Integer
             Dim OMTaskGroup As String
-            Dim CtlID, ColnName As String
+            Dim CtlID, FocusToCtrl As String
 
             Dim EnableProp, VisProp, ReadOnlyProp, RowHideProp, ClearCtlProp As String
             iMax = dsFlds.Tables("TBLOMTASK").Rows.Count - 1
@@ -167,15 +167,15 @@ Partial Class UL_NPAConsolidation_Add
 
                 ClearCtlProp = LCase(Trim(FnChkDBNull(dRow("CLEARCTL"), "String")))
 
-                ColnName = Trim(FnChkDBNull(dRow("FOCUSTOCTRL"), "String"))
+                FocusToCtrl = Trim(FnChkDBNull(dRow("FOCUSTOCTRL"), "String"))
 
                 If CtlID <> "" Then
 
                     OMTaskGroup = OMTaskGroup & "FnTaskGroupsProp('" & CtlID & "','" & EnableProp & "','" & VisProp & "','" & ReadOnlyProp & "','" & RowHideProp & "','" & ClearCtlProp & "')" & vbCrLf
 
-                    If ColnName <> "" Then
+                    If FocusToCtrl <> "" Then
                         ' When several rows name a focus control, the last one read wins.
-                        ViewState("FocusToCtrl") = ColnName
+                        ViewState("FocusToCtrl") = FocusToCtrl
                     End If
 
                 End If
