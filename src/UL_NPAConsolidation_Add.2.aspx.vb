@@ -115,7 +115,6 @@ Partial Public Class UL_NPAConsolidation_Add
         Dim HdnPrvPgQryStrVal As String
         Dim Row As DataRow
         Try
-            DsUpMenuDtl = New DataSet
             DsUpMenuDtl = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If DsUpMenuDtl.Tables.Count > 0 AndAlso DsUpMenuDtl.Tables(0).Rows.Count > 0 Then
                 Row = DsUpMenuDtl.Tables(0).Rows(0)
@@ -148,7 +147,6 @@ Partial Public Class UL_NPAConsolidation_Add
         Dim HdnPrvPgQryStrVal As String
         Dim Row As DataRow
         Try
-            DsTopMenuDtl = New DataSet
             DsTopMenuDtl = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If DsTopMenuDtl.Tables.Count > 0 AndAlso DsTopMenuDtl.Tables(0).Rows.Count > 0 Then
                 Row = DsTopMenuDtl.Tables(0).Rows(0)
