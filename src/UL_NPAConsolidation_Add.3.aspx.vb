@@ -274,7 +274,7 @@ Partial Public Class UL_NPAConsolidation_Add
 
     Private Sub ProcChildMenu(ByVal StrToolTxt As String)
         Try
-            Dim dsXmlData As New DataSet
+            Dim dsXmlData As DataSet
             Dim relDataRelation As DataRelation
             Dim Indx1, Indx2 As Integer
             Dim StrXmlFileRoot As String
