@@ -23,7 +23,6 @@ Partial Public Class UL_NPAConsolidation_Add
             Dim blnIsActionFrmPreviousTBAction As Boolean = False
 
 
-            blnIsActionFrmPreviousTBAction = False
             If blnFrmShowMsg = False And Right(FnRtnColValue("evOprtnTag"), 1) = Action Then blnIsActionFrmPreviousTBAction = True
             ' Only the last character of the tag is kept. Print and execute restore the tag from
             ' this value, so a longer tag comes back as its final letter only.
