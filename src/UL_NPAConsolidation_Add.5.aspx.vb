@@ -151,8 +151,6 @@ Partial Class UL_NPAConsolidation_Add
                 Dim dRow As DataRow
                 dRow = dsFlds.Tables("TBLOMTASK").Rows(i)
 
-                CtlID = ""
-
                 CtlID = Trim(FnChkDBNull(dRow("CTLID"), "String"))
 
                 EnableProp = LCase(Trim(FnChkDBNull(dRow("ENABLE"), "String")))
@@ -276,8 +274,6 @@ Partial Class UL_NPAConsolidation_Add
                 For i = 0 To iMaxCnt
 
                     If StrSesnArr(i) <> "" Then
-
-                        ReDim StrSesnVal(2)
 
                         StrSesnVal = FnSplit(StrSesnArr(i), "|")
                         If StrSesnVal(0) <> "" Then
