@@ -292,9 +292,7 @@ Partial Class UL_NPAConsolidation_Add
 
     Private Function FnSplit(ByVal Value As String, ByVal Splitter As String) As String()
         Try
-            Dim arr() As String
-            arr = Split(Value, Splitter)
-            Return arr
+            Return Split(Value, Splitter)
         Catch
             Throw
         End Try
