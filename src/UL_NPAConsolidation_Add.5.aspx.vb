@@ -365,9 +365,9 @@ Partial Class UL_NPAConsolidation_Add
             For i = 3 To iMaxArr
                 Select Case i
                     Case 3
-                        Me.TXTBrID.Text = arr(3).ToString
+                        Me.TXTBrID.Text = arr(3)
                     Case 4
-                        Me.TTDAsOnDate.Text = arr(4).ToString
+                        Me.TTDAsOnDate.Text = arr(4)
                 End Select
             Next
             If arr.Length > 2 Then
@@ -683,12 +683,12 @@ Partial Class UL_NPAConsolidation_Add
 
 
             With dsFlds.Tables("TBLCONTROL").Rows(0)
-                .Item("DBrID") = DTXTBrID.Text.ToString
-                .Item("BrID") = TXTBrID.Text.ToString
-                .Item("AsOnDate") = TTDAsOnDate.Text.ToString
-                .Item("HdnMnuID") = HDNHdnMnuID.Value.ToString
-                .Item("OprBrID") = HDNOprBrID.Value.ToString
-                .Item("Busnsdt") = HDNBusnsdt.Value.ToString
+                .Item("DBrID") = DTXTBrID.Text
+                .Item("BrID") = TXTBrID.Text
+                .Item("AsOnDate") = TTDAsOnDate.Text
+                .Item("HdnMnuID") = HDNHdnMnuID.Value
+                .Item("OprBrID") = HDNOprBrID.Value
+                .Item("Busnsdt") = HDNBusnsdt.Value
             End With
 
             If dsFlds.Tables("TBLCONTROLDEF").Rows.Count <= 0 Then
@@ -696,10 +696,10 @@ Partial Class UL_NPAConsolidation_Add
                 dsFlds.Tables("TBLCONTROLDEF").Rows.Add(dRow)
             End If
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString
-                .Item("URL") = HDN_URL.Value.ToString
-                .Item("DynTlBrChange") = HdnDynTlBrChange.Value.ToString
-                .Item("DisableAll") = HDNDisableAll.Value.ToString
+                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value
+                .Item("URL") = HDN_URL.Value
+                .Item("DynTlBrChange") = HdnDynTlBrChange.Value
+                .Item("DisableAll") = HDNDisableAll.Value
             End With
 
             If dsFlds.Tables("TBLOMTASK").Rows.Count <= 0 Then
