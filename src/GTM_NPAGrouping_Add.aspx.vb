@@ -108,7 +108,6 @@ Partial Public Class UL_NPAConsolidation_Add
         Try
             Dim ReturnValues As Collection
             Dim strInput As String = Request.Form("txtGetIt").ToUpper()
-            ReturnValues = New Collection()
             ReturnValues = objUIFunctions.FnGetItCommon(strInput, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
             If IsNothing(ReturnValues) Then
                 SetFocus("txtGetIt")
