@@ -360,14 +360,11 @@ Partial Public Class UL_NPAConsolidation_Add
 
     Private Function FnGetUnAuthorizedId(ByVal ScrId As String, ByVal KeyFields As String)
         Try
-            Dim RetStr(2) As String
             Dim UnqId As String
 
             UnqId = Session("UNQID")
 
-            RetStr = objUIFunctions.FnGetUnAuthorizedId(UnqId, ScrId, KeyFields)
-
-            Return RetStr
+            Return objUIFunctions.FnGetUnAuthorizedId(UnqId, ScrId, KeyFields)
         Catch
             Throw
         End Try
