@@ -346,7 +346,7 @@ Partial Public Class UL_NPAConsolidation_Add
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
 
         Try
-            Dim ValArr(4) As String
+            Dim ValArr() As String
             ValArr = Split(Value, "|")
             If ValArr.Length >= ForMenuOrScreenOrPathOrRights Then
                 FnRetPageHdnVal = ValArr(ForMenuOrScreenOrPathOrRights - 1)
