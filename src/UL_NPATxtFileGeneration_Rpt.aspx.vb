@@ -717,14 +717,14 @@ Partial Class UL_NPATxtFileGeneration_Rpt
 
     Private Sub ProcAsgnCaptn(ByRef xmlDoc As XmlDocument, ByVal DView As DataView)
         Dim i As Integer
-        Dim strStr As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+        Dim strCtlPrefix As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
         Dim strFinStr As String
         Dim objXMLNodeList As XmlNodeList
         Dim objXMLNode As XmlNode
 
         Try
             For i = 0 To DView.Count - 1
-                strFinStr = "DETAIL/Table[PageCtlName='" & Mid(DView.Item(i).Item("Name"), strStr.Length + 2) & "']/PageCtlName"
+                strFinStr = "DETAIL/Table[PageCtlName='" & Mid(DView.Item(i).Item("Name"), strCtlPrefix.Length + 2) & "']/PageCtlName"
                 objXMLNode = xmlDoc.SelectSingleNode(strFinStr)
 
                 If Not (IsNothing(objXMLNode)) Then
@@ -756,13 +756,13 @@ Partial Class UL_NPATxtFileGeneration_Rpt
 
     Private Sub ProcAsgnValToCaptn(ByRef xmlDoc As XmlDocument)
         Try
-            Dim strScrId As String
-            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            LTXTPGCaption.Text = FnAsgnCaptn(xmlDoc, "Generate files to NPA", "PGCaption", objTdll.FNReadResource(strScrId & "_PGCaption", strlang, "CAPTION"))
-            LTXTBrID.Text = FnAsgnCaptn(xmlDoc, "Branch ID", "BrID", objTdll.FNReadResource(strScrId & "_BrID", strlang, "CAPTION"))
-            LTXTFromDt.Text = FnAsgnCaptn(xmlDoc, "From date", "FromDt", objTdll.FNReadResource(strScrId & "_FromDt", strlang, "CAPTION"))
-            LTTDToDt_TEXT.Text = FnAsgnCaptn(xmlDoc, "To Date", "ToDt", objTdll.FNReadResource(strScrId & "_ToDt", strlang, "CAPTION"))
-            LCHKChkAllBr.Text = FnAsgnCaptn(xmlDoc, "Check For All Branches", "ChkAllBr", objTdll.FNReadResource(strScrId & "_ChkAllBr", strlang, "CAPTION"))
+            Dim strMenuId As String
+            strMenuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            LTXTPGCaption.Text = FnAsgnCaptn(xmlDoc, "Generate files to NPA", "PGCaption", objTdll.FNReadResource(strMenuId & "_PGCaption", strlang, "CAPTION"))
+            LTXTBrID.Text = FnAsgnCaptn(xmlDoc, "Branch ID", "BrID", objTdll.FNReadResource(strMenuId & "_BrID", strlang, "CAPTION"))
+            LTXTFromDt.Text = FnAsgnCaptn(xmlDoc, "From date", "FromDt", objTdll.FNReadResource(strMenuId & "_FromDt", strlang, "CAPTION"))
+            LTTDToDt_TEXT.Text = FnAsgnCaptn(xmlDoc, "To Date", "ToDt", objTdll.FNReadResource(strMenuId & "_ToDt", strlang, "CAPTION"))
+            LCHKChkAllBr.Text = FnAsgnCaptn(xmlDoc, "Check For All Branches", "ChkAllBr", objTdll.FNReadResource(strMenuId & "_ChkAllBr", strlang, "CAPTION"))
 
         Catch
             Throw
