@@ -187,13 +187,13 @@ Partial Class UL_NPATxtFileGeneration_Rpt
     Private Sub Page_PreRender(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
         Try
             Dim StrScript As String
-            Dim StrPrevScrId As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            Dim StrScreenId As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             If (Not IsPostBack) Then
-                If (Not Session(StrPrevScrId & "PrntTlBarAXN") Is Nothing) Then
-                    Session.Remove(StrPrevScrId & "PrntTlBarAXN")
+                If (Not Session(StrScreenId & "PrntTlBarAXN") Is Nothing) Then
+                    Session.Remove(StrScreenId & "PrntTlBarAXN")
                 End If
-                If (Not Session(StrPrevScrId & "CALLED") Is Nothing) Then
-                    Session.Remove(StrPrevScrId & "CALLED")
+                If (Not Session(StrScreenId & "CALLED") Is Nothing) Then
+                    Session.Remove(StrScreenId & "CALLED")
                 End If
             End If
             If Not IsStartupScriptRegistered("ExecuteTask") Then
@@ -770,10 +770,10 @@ Partial Class UL_NPATxtFileGeneration_Rpt
     End Sub
 
     Private Function FnToolbarActions(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
-        Dim StrScrId As String
+        Dim StrPageID As String
         Try
             ViewState("PreTBAction") = Right(FnRtnColValue("evOprtnTag"), 1)
-            StrScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            StrPageID = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
             Select Case Action
                 Case "L" 'Clear
                     If Not blnFrmShowMsg Then
