@@ -460,21 +460,21 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             objDs = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, _
                                                    FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If objDs.Tables.Count > 0 AndAlso objDs.Tables(0).Rows.Count > 0 Then
-                Dim StrMenuDetl As DataRow = objDs.Tables(0).Rows(0)
+                Dim drBtnUp As DataRow = objDs.Tables(0).Rows(0)
                 StrOldQryString = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId"), "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId"), "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath"), "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights"), "String")
-                strUrl = FnChkDBNull(StrMenuDetl.Item("link"), "String")
-                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType"), "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(drBtnUp.Item("MId"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(drBtnUp.Item("ScrId"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(drBtnUp.Item("MenuPath"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(drBtnUp.Item("AccessRights"), "String")
+                strUrl = FnChkDBNull(drBtnUp.Item("link"), "String")
+                StrMnuType = FnChkDBNull(drBtnUp.Item("MnuType"), "String")
                 If StrMnuType = "M" Then
                     strTempUrl = strUrl
                 Else
                     strTempUrl = strUrl & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                 End If
                 HdnPageQryStrVal.Value = StrOldQryString
-                StrMenuDetl = Nothing
+                drBtnUp = Nothing
 
                 StrScpt = "<SCRIPT language='javascript'>FnLinkUp('" & strTempUrl & "')</SCRIPT>"
                 RegisterStartupScript("UpMenu", StrScpt)
@@ -494,21 +494,21 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             objDs = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, _
                                                    FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
             If objDs.Tables.Count > 0 AndAlso objDs.Tables(0).Rows.Count > 0 Then
-                Dim StrMenuDetl As DataRow = objDs.Tables(0).Rows(0)
+                Dim drBtnClose As DataRow = objDs.Tables(0).Rows(0)
                 StrOldQryString = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(StrMenuDetl.Item("MId"), "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("ScrId"), "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("MenuPath"), "String") & "|"
-                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(StrMenuDetl.Item("AccessRights"), "String")
-                strUrl = FnChkDBNull(StrMenuDetl.Item("link"), "String")
-                StrMnuType = FnChkDBNull(StrMenuDetl.Item("MnuType"), "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(drBtnClose.Item("MId"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(drBtnClose.Item("ScrId"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(drBtnClose.Item("MenuPath"), "String") & "|"
+                HdnPageQryStrVal.Value = HdnPageQryStrVal.Value & FnChkDBNull(drBtnClose.Item("AccessRights"), "String")
+                strUrl = FnChkDBNull(drBtnClose.Item("link"), "String")
+                StrMnuType = FnChkDBNull(drBtnClose.Item("MnuType"), "String")
                 If StrMnuType = "M" Then
                     strTempUrl = strUrl
                 Else
                     strTempUrl = strUrl & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                 End If
                 HdnPageQryStrVal.Value = StrOldQryString
-                StrMenuDetl = Nothing
+                drBtnClose = Nothing
 
                 StrScpt = "<SCRIPT language='javascript'>FnLinkUp('" & strTempUrl & "')</SCRIPT>"
                 RegisterStartupScript("CloseMenu", StrScpt)
@@ -611,10 +611,10 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             If ret <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim)
             Else
-                Dim TblNTLBR As DataRow
-                TblNTLBR = dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                ProcGenerateRpt(TblNTLBR.Item("URL"))
-                TblNTLBR = Nothing
+                Dim dr As DataRow
+                dr = dsFlds.Tables("TBLCONTROLDEF").Rows(0)
+                ProcGenerateRpt(dr.Item("URL"))
+                dr = Nothing
             End If
 
         Catch
@@ -629,10 +629,10 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             If ret <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim)
             Else
-                Dim TblNTLBR As DataRow
-                TblNTLBR = dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                ProcGenerateRpt(TblNTLBR.Item("URL"))
-                TblNTLBR = Nothing
+                Dim dr As DataRow
+                dr = dsFlds.Tables("TBLCONTROLDEF").Rows(0)
+                ProcGenerateRpt(dr.Item("URL"))
+                dr = Nothing
                 FnFocusToFirstCtl()
             End If
 
