@@ -1100,7 +1100,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
 
 
     Private Function FnOMTaskGroupsProp(ByVal dsFlds As DataSet) As String
-        Dim strCntr As Integer
+        Dim i As Integer
         Dim strReturn As String
         Dim StrCtlId As String
         Dim StrEnable As String
@@ -1111,8 +1111,8 @@ Partial Class UL_NPATxtFileGeneration_Rpt
         Dim StrFocusToCtrl As String
 
         Try
-            For strCntr = 0 To dsFlds.Tables("TBLOMTASK").Rows.Count - 1
-                With dsFlds.Tables("TBLOMTASK").Rows(strCntr)
+            For i = 0 To dsFlds.Tables("TBLOMTASK").Rows.Count - 1
+                With dsFlds.Tables("TBLOMTASK").Rows(i)
                     StrCtlId = ""
                     StrCtlId = Trim(FnChkDBNull(.Item("CTLID"), "String"))
                     StrEnable = LCase(Trim(FnChkDBNull(.Item("ENABLE"), "String")))
@@ -1245,11 +1245,11 @@ Partial Class UL_NPATxtFileGeneration_Rpt
 
     Public Function ProcRetKeyFldValFrmSes(ByVal KeyWords As String) As Object
         Dim SplittedValues() As String
-        Dim strCntr As Int32
+        Dim Cntr As Int32
         Try
             SplittedValues = Split(KeyWords, StrSeperator)
-            For strCntr = 3 To SplittedValues.Length - 1
-                Select Case strCntr
+            For Cntr = 3 To SplittedValues.Length - 1
+                Select Case Cntr
                     Case 3
                         FnSetBlnValue(CHKChkAllBr, SplittedValues(3).ToString)
                     Case 4
@@ -1567,15 +1567,15 @@ Partial Class UL_NPATxtFileGeneration_Rpt
 
     Private Function FnSplitTaskGrp(ByVal Value As String, ByVal FnName As String) As String
         Dim StrTokens() As String
-        Dim strCnt As Integer
+        Dim intCtr As Integer
         Dim StrFnCall As String
         Try
             StrTokens = Split(Value, "|")
-            For strCnt = 0 To StrTokens.Length - 1
+            For intCtr = 0 To StrTokens.Length - 1
                 If FnName <> "" Then
-                    StrFnCall = StrFnCall & FnName & "('" & StrTokens(strCnt) & "');"
+                    StrFnCall = StrFnCall & FnName & "('" & StrTokens(intCtr) & "');"
                 Else
-                    FnExeCuteServerTasks(StrTokens(strCnt))
+                    FnExeCuteServerTasks(StrTokens(intCtr))
                 End If
             Next
             FnSplitTaskGrp = StrFnCall
