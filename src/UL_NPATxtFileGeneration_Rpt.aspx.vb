@@ -161,7 +161,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
                         Exit Sub
                     Else
                         FnRetriveFromDs()
-                        HdnDynTlBrChange.Value = CStr(ToolTxt.Value) & "#" & HdnDynTlBrChange.Value
+                        HdnDynTlBrChange.Value = ToolTxt.Value & "#" & HdnDynTlBrChange.Value
                         ViewState("DefaultOMTask") = ViewState("OMTaskGroup")
                         FnFocusToFirstCtl()
                     End If
@@ -1253,9 +1253,9 @@ Partial Class UL_NPATxtFileGeneration_Rpt
                     Case 3
                         FnSetBlnValue(CHKChkAllBr, SplittedValues(3).ToString)
                     Case 4
-                        CType(TXTBrID, TTtext.FRW.TTtext).Text = SplittedValues(4).ToString
+                        TXTBrID.Text = SplittedValues(4).ToString
                     Case 5
-                        CType(TXTFromDt, TTtext.FRW.TTtext).Text = SplittedValues(5).ToString
+                        TXTFromDt.Text = SplittedValues(5).ToString
                     Case 6
                         TTDToDt.Text = SplittedValues(6).ToString
                 End Select
@@ -1338,8 +1338,8 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             dr("OprBrID") = HDNOprBrID.Value.ToString
             dr("ChkAllBr") = FnRtnBlnValue(CHKChkAllBr)
             dr("DBrID") = DTXTBrID.Text.ToString
-            dr("BrID") = CType(TXTBrID, TTtext.FRW.TTtext).Text.ToString
-            dr("FromDt") = CType(TXTFromDt, TTtext.FRW.TTtext).Text.ToString
+            dr("BrID") = TXTBrID.Text.ToString
+            dr("FromDt") = TXTFromDt.Text.ToString
             dr("ToDt") = TTDToDt.Text.ToString
             dr = Nothing
 
@@ -1390,8 +1390,8 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             HDNOprBrID.Value = FnChkDBNull(dr("OprBrID"), "String")
             FnSetBlnValue(CHKChkAllBr, FnChkDBNull(dr("ChkAllBr"), "String"))
             DTXTBrID.Text = FnChkDBNull(dr("DBrID"), "String")
-            CType(TXTBrID, TTtext.FRW.TTtext).Text = FnChkDBNull(dr("BrID"), "String")
-            CType(TXTFromDt, TTtext.FRW.TTtext).Text = FnChkDBNull(dr("FromDt"), "String")
+            TXTBrID.Text = FnChkDBNull(dr("BrID"), "String")
+            TXTFromDt.Text = FnChkDBNull(dr("FromDt"), "String")
             TTDToDt.Text = FnChkDBNull(dr("ToDt"), "String")
 
             dr = Nothing
@@ -1425,8 +1425,8 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             HDNOprBrID.Value = ""
             FnSetBlnValue(CHKChkAllBr, CStr(False))
             DTXTBrID.Text = ""
-            CType(TXTBrID, TTtext.FRW.TTtext).Text = ""
-            CType(TXTFromDt, TTtext.FRW.TTtext).Text = ""
+            TXTBrID.Text = ""
+            TXTFromDt.Text = ""
             TTDToDt.Text = ""
             HDN_HDU_PK_ID.Value = ""
             HDN_URL.Value = ""
@@ -1440,7 +1440,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
     Public Function FnFocusToFirstCtl()
         Try
 
-            If CType(TXTBrID, TTtext.FRW.TTtext).Enabled = True Then
+            If TXTBrID.Enabled = True Then
                 SetFocus("TXTBrID")
             End If
 
@@ -1541,7 +1541,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
         Try
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString)
-            strRetMessage = CType(CObj(objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName, blnAllowOverride)), String())
+            strRetMessage = objOMan.FnCallFrmUIEvent(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), CtlName, EventName, blnAllowOverride)
             objXmlMsg.FuncGetXMLString(strRetMessage(1), ColnEntVar, dsFlds, StrRtnErrMsg, StrDetXmlSchema)
             Return strRetMessage(0)
         Catch
