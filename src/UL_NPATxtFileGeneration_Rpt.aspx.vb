@@ -1251,13 +1251,13 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             For Cntr = 3 To SplittedValues.Length - 1
                 Select Case Cntr
                     Case 3
-                        FnSetBlnValue(CHKChkAllBr, SplittedValues(3).ToString)
+                        FnSetBlnValue(CHKChkAllBr, SplittedValues(3))
                     Case 4
-                        TXTBrID.Text = SplittedValues(4).ToString
+                        TXTBrID.Text = SplittedValues(4)
                     Case 5
-                        TXTFromDt.Text = SplittedValues(5).ToString
+                        TXTFromDt.Text = SplittedValues(5)
                     Case 6
-                        TTDToDt.Text = SplittedValues(6).ToString
+                        TTDToDt.Text = SplittedValues(6)
                 End Select
             Next
             If SplittedValues.Length > 2 Then
@@ -1335,12 +1335,12 @@ Partial Class UL_NPATxtFileGeneration_Rpt
                 dsFlds.Tables("TBLCONTROL").Rows.Add(dr)
             End If
             dr = dsFlds.Tables("TBLCONTROL").Rows(0)
-            dr("OprBrID") = HDNOprBrID.Value.ToString
+            dr("OprBrID") = HDNOprBrID.Value
             dr("ChkAllBr") = FnRtnBlnValue(CHKChkAllBr)
-            dr("DBrID") = DTXTBrID.Text.ToString
-            dr("BrID") = TXTBrID.Text.ToString
-            dr("FromDt") = TXTFromDt.Text.ToString
-            dr("ToDt") = TTDToDt.Text.ToString
+            dr("DBrID") = DTXTBrID.Text
+            dr("BrID") = TXTBrID.Text
+            dr("FromDt") = TXTFromDt.Text
+            dr("ToDt") = TTDToDt.Text
             dr = Nothing
 
             Dim drTbl As DataRow
@@ -1350,10 +1350,10 @@ Partial Class UL_NPATxtFileGeneration_Rpt
             End If
 
             drTbl = dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-            drTbl("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString
-            drTbl("URL") = HDN_URL.Value.ToString
-            drTbl("DynTlBrChange") = HdnDynTlBrChange.Value.ToString
-            drTbl("DisableAll") = HDNDisableAll.Value.ToString
+            drTbl("HDU_PK_ID") = HDN_HDU_PK_ID.Value
+            drTbl("URL") = HDN_URL.Value
+            drTbl("DynTlBrChange") = HdnDynTlBrChange.Value
+            drTbl("DisableAll") = HDNDisableAll.Value
 
             drTbl = Nothing
 
