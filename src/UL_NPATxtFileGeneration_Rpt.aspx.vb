@@ -453,7 +453,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
     End Sub
 
     Private Sub ProcBtnUp()
-        Dim objDs As New DataSet
+        Dim objDs As DataSet
         Dim strUrl, strTempUrl, StrPath, strOtherPath, StrMnuType, StrScpt, StrOldQryString As String
 
         Try
@@ -487,7 +487,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
     End Sub
 
     Private Sub ProcBtnClose()
-        Dim objDs As New DataSet
+        Dim objDs As DataSet
         Dim strUrl, strTempUrl, StrPath, strOtherPath, StrMnuType, StrScpt, StrOldQryString As String
 
         Try
@@ -813,7 +813,6 @@ Partial Class UL_NPATxtFileGeneration_Rpt
 
         Try
             strCtrlVal = Request.Form("txtGetIt").ToUpper
-            objCom = New Collection
             objCom = objUIFunctions.FnGetItCommon(strCtrlVal, FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), Session("evUsrId"), Session("evJobRole"))
             If IsNothing(objCom) Then
                 SetFocus("txtGetIt")
@@ -980,7 +979,7 @@ Partial Class UL_NPATxtFileGeneration_Rpt
     End Function
 
     Private Function FnRetPageHdnVal(ByVal Value As String, ByVal ForMenuOrScreenOrPathOrRights As Integer) As String
-        Dim Vals(4) As String
+        Dim Vals() As String
         Try
             Vals = Split(Value, "|")
             If Vals.Length >= ForMenuOrScreenOrPathOrRights Then
@@ -1113,7 +1112,6 @@ Partial Class UL_NPATxtFileGeneration_Rpt
         Try
             For i = 0 To dsFlds.Tables("TBLOMTASK").Rows.Count - 1
                 With dsFlds.Tables("TBLOMTASK").Rows(i)
-                    StrCtlId = ""
                     StrCtlId = Trim(FnChkDBNull(.Item("CTLID"), "String"))
                     StrEnable = LCase(Trim(FnChkDBNull(.Item("ENABLE"), "String")))
                     StrVisible = LCase(Trim(FnChkDBNull(.Item("VISIBLE"), "String")))
@@ -1204,7 +1202,6 @@ Partial Class UL_NPATxtFileGeneration_Rpt
                 arrSession = FnSplit(strTmp, ",")
                 For i = 0 To (arrSession.Length - 1)
                     If arrSession(i) <> "" Then
-                        ReDim arrTmp(2)
                         arrTmp = FnSplit(arrSession(i), "|")
                         If arrTmp(0) <> "" Then
                             Session(arrTmp(0)) = arrTmp(1)
@@ -1221,10 +1218,8 @@ Partial Class UL_NPATxtFileGeneration_Rpt
 
 
     Private Function FnSplit(ByVal Value As String, ByVal Splitter As String) As String()
-        Dim Vals() As String
         Try
-            Vals = Split(Value, Splitter)
-            Return Vals
+            Return Split(Value, Splitter)
         Catch
             Throw
         End Try
