@@ -62,9 +62,9 @@ Partial Class UL_NPAConsolidation_Add
             ' CRLF is removed first, then lone CR and LF, so "A<CR><LF>B" gives "AB". The values
             ' are placed inside quoted script strings, and a line break there would split the
             ' generated call.
-            strValue = Replace(strValue, Chr(13) & Chr(10), "")
-            strValue = Replace(strValue, Chr(13), "")
-            strValue = Replace(strValue, Chr(10), "")
+            strValue = Replace(strValue, vbCrLf, "")
+            strValue = Replace(strValue, vbCr, "")
+            strValue = Replace(strValue, vbLf, "")
             Return Trim(strValue)
         Catch
             Throw

@@ -101,9 +101,9 @@ Partial Public Class UL_NPA_Marking_Add
             ' Line breaks are removed from every value, not only replaced nulls.
             ' FnOMTaskGroupsProp puts these values inside one generated script line, and a break
             ' there would split the FnTaskGroupsProp call.
-            strValue = Replace(strValue, Chr(13) & Chr(10), "")
-            strValue = Replace(strValue, Chr(13), "")
-            strValue = Replace(strValue, Chr(10), "")
+            strValue = Replace(strValue, vbCrLf, "")
+            strValue = Replace(strValue, vbCr, "")
+            strValue = Replace(strValue, vbLf, "")
             Return (Trim(strValue))
         Catch
             Throw

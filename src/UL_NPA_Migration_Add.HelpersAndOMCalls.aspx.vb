@@ -45,8 +45,8 @@ Partial Public Class UL_NPA_Migration_Add
                     End If
             End Select
             strValue = Replace(strValue, vbCrLf, "")
-            strValue = Replace(strValue, Chr(13), "")
-            strValue = Replace(strValue, Chr(10), "")
+            strValue = Replace(strValue, vbCr, "")
+            strValue = Replace(strValue, vbLf, "")
             FnChkDBNull = Trim(strValue)
         Catch
             Throw
